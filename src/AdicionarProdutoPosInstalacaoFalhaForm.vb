@@ -1,0 +1,48 @@
+Public Class AdicionarProdutoPosInstalacaoFalhaForm
+
+    Private produtoSelecionadoDataRow As DataRow
+    Private versaoSelecionadaDataRow As DataRow
+    Private _logFile As String = Nothing
+
+    Sub New(produtoSelecionado As DataRow, versaoSelecionada As DataRow, Optional logFile As String = Nothing)
+
+        InitializeComponent()
+        Me.Icon = My.Resources.valvivex
+        produtoSelecionadoDataRow = produtoSelecionado
+        versaoSelecionadaDataRow = versaoSelecionada
+
+        ' In VB, comparing a string with Nothing treats Nothing as empty, so both Nothing and ""
+        ' keep the button hidden.
+        If logFile <> Nothing Then
+            _logFile = logFile
+            SimpleButton1.Show()
+        End If
+
+    End Sub
+
+    Private Sub AdicionarProdutoPosInstalacaoFalhaForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+
+        Dim nome1 As String = produtoSelecionadoDataRow("Nome")
+        ' Only the " 4.0" suffix is removed here.
+        If nome1.EndsWith(" 4.0") Then nome1 = nome1.Substring(0, nome1.Length - 4)
+        Me.Text = "VALVIVEX Instalador - Instalação do " & nome1 & " " & versaoSelecionadaDataRow("Versao")
+
+    End Sub
+
+    Private Sub NextSimpleButton_Click(sender As Object, e As EventArgs) Handles NextSimpleButton.Click
+
+        Me.Close()
+
+    End Sub
+
+    Private Sub SimpleButton1_Click(sender As Object, e As EventArgs) Handles SimpleButton1.Click
+
+        Try
+            ' Opens the log with its associated program; errors are ignored.
+            Process.Start(_logFile)
+        Catch ex As Exception
+        End Try
+
+    End Sub
+
+End Class
