@@ -178,7 +178,7 @@ Public Class AdicionarProdutoEncontrarInstaladorForm
             Else
 
                 Select Case e.State
-                    Case CompletedState.Complete
+                    Case CompletedState.Succeeded
                         LabelControl1.Text = "O download foi concluído! Clique novamente em Continuar."
                         FazerDownloadRadioButton.Tag = e.FileName
                     Case CompletedState.Canceled

@@ -113,6 +113,13 @@ Public Class AdicionarProdutoPrincipalForm
         End If
     End Sub
 
+    Private Sub CatalogoProdutosGridView_CustomDrawCell(sender As Object, e As DevExpress.XtraGrid.Views.Base.RowCellCustomDrawEventArgs)
+        ' A product that is already installed is drawn greyed, as it cannot be checked.
+        If CatalogoProdutosGridView.GetRowCellValue(e.RowHandle, "JaInstalado") Then
+            e.Appearance.ForeColor = Color.Gray
+        End If
+    End Sub
+
     Private Sub NextSimpleButton_Click(sender As Object, e As EventArgs) Handles NextSimpleButton.Click
 
         Dim nomeProduto As String = produtoSelecionadoDataRow("Nome")

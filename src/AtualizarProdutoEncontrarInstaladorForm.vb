@@ -135,7 +135,7 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
                 Me.Invoke(d, New Object() {sender, e})
             Else
                 Select Case e.State
-                    Case FileDownloader.CompletedState.Completed
+                    Case FileDownloader.CompletedState.Succeeded
                         LabelControl1.Text = "O download foi concluído! Clique novamente em Continuar."
                         'HACK: FazerDownloadRadioButton.Tag armazena o caminho do arquivo baixado para reaproveitá-lo, caso o download já tenha ocorrido corretamente, ou passa a função do botão para retentar o download, caso tenha ocorrido algum contratempo.
                         FazerDownloadRadioButton.Tag = e.FileName

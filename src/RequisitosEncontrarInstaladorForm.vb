@@ -137,7 +137,7 @@ Public Class RequisitosEncontrarInstaladorForm
                         LabelControl1.Text = "O download foi concluído! Clique novamente em Continuar."
 
                         FazerDownloadRadioButton.Tag = e.FileName
-                    Case FileDownloader.CompletedState.Cancelled
+                    Case FileDownloader.CompletedState.Canceled
                         LabelControl1.Text = "O download foi cancelado! Para tentar novamente, clique em Continuar."
                         FazerDownloadRadioButton.Tag = "CANCELED"
                     Case FileDownloader.CompletedState.Failed
