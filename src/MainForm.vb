@@ -677,7 +677,7 @@ Public Class MainForm
                             Try
                                 ' InstallDate is stored as yyyyMMdd text. A missing or malformed
                                 ' value leaves the previous label text.
-                                Me.DataInstalacaoLabel.Text = DateTime.ParseExact(regKeyProdutoInstalado.GetValue("InstallDate"), "yyyyMMdd", Nothing).ToString("yyyy-MM-dd")
+                                Me.DataInstalacaoLabel.Text = DateTime.ParseExact(regKeyProdutoInstalado.GetValue("InstallDate"), "yyyyMMdd", Nothing).ToString("dd/MM/yyyy")
                             Catch
 
                             End Try
