@@ -391,9 +391,9 @@ Namespace DevExpress.XtraGrid.Views.Grid
             _focusedRow = row
             If _grid IsNot Nothing Then
                 _grid.Invalidate()
-                Dim shown = Math.Max(1, _grid.DisplayedRowCount(False))
+                Dim shown = _grid.DisplayedRowCount(False)
                 Dim first = _grid.FirstDisplayedScrollingRowIndex
-                If row IsNot Nothing AndAlso first >= 0 AndAlso (handle < first OrElse handle >= first + shown) Then
+                If row IsNot Nothing AndAlso shown > 0 AndAlso first >= 0 AndAlso (handle < first OrElse handle >= first + shown) Then
                     _grid.FirstDisplayedScrollingRowIndex = If(handle < first, handle, handle - shown + 1)
                 End If
             End If
