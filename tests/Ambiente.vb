@@ -8,11 +8,13 @@ Imports System.Threading
 Friend Module Ambiente
 
     ''' <summary>
-    ''' A fresh data folder in place of pastaComum; the test's thread gets the forms'
-    ''' synchronization context, so downloads report back to it as they do in the program.
+    ''' A fresh data folder in place of pastaComum, and no catalogue in memory, as at a first
+    ''' start; the test's thread gets the forms' synchronization context, so downloads report back
+    ''' to it as they do in the program.
     ''' </summary>
     Function NovaPastaComum() As String
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Catalogo.catalogoDataSet.Clear()
         Dim pasta = Path.Combine(Path.GetTempPath(), "velrivan-" & Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(pasta)
         Geral.pastaComum = pasta
@@ -96,9 +98,18 @@ Friend Module Ambiente
             Return Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & productCode, valoresUninstall)
         End Function
 
+        ''' <summary>
+        ''' Mono's registry keeps a key opened with a trailing "\" (as UpgradeCodeInstalado opens
+        ''' it) cached after the key is deleted, so later tests would still find it: the deleted
+        ''' keys are forgotten too.
+        ''' </summary>
         Public Sub Dispose() Implements IDisposable.Dispose
             For Each caminho In chaves
                 Registry.LocalMachine.DeleteSubKeyTree(caminho, False)
+            Next
+            Dim cache = CType(Type.GetType("Microsoft.Win32.KeyHandler")?.GetField("dir_to_handler", BindingFlags.NonPublic Or BindingFlags.Static)?.GetValue(Nothing), Hashtable)
+            For Each pasta In If(cache?.Keys.Cast(Of String).Where(Function(p) Not Directory.Exists(p)).ToList, New List(Of String))
+                cache.Remove(pasta)
             Next
         End Sub
     End Class

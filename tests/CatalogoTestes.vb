@@ -28,12 +28,6 @@ Friend Module CatalogoDeTeste
 End Module
 
 Public Class CatalogoTestes
-    Implements IDisposable
-
-    ' A fresh start has no catalogue in memory (InicioTestes relies on it).
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Catalogo.catalogoDataSet.Clear()
-    End Sub
 
     ''' <summary>Sends the server's catalogue (only) through a proxy nobody listens on.</summary>
     Private Class SemCatalogoNoServidor

@@ -1,8 +1,6 @@
 ' Job 4 (product details) and the list of installed products read from the registry.
-Imports System.Reflection
 
 Public Class ProdutosInstaladosTestes
-    Implements IDisposable
 
     Const ESQUEMAS = "{63B65DD8-2893-4ECA-B40A-49FB9B41248A}"
     ' Made up: an older Esquemas XSD (0.9.0) and a "MySQL Server T1" in the test's catalogue, an
@@ -12,17 +10,6 @@ Public Class ProdutosInstaladosTestes
     Const MYSQL = "{5D0C4E71-3A2B-4C8D-9E1F-0A1B2C3D4E06}"
     Const MYSQL_8_0_1 = "{5D0C4E71-3A2B-4C8D-9E1F-0A1B2C3D4E03}"
     Const AVULSO = "{5D0C4E71-3A2B-4C8D-9E1F-0A1B2C3D4E04}"
-
-    ' A fresh start has no catalogue in memory (InicioTestes relies on it). Mono's registry keeps
-    ' a key opened with a trailing "\" (as UpgradeCodeInstalado opens it) cached after the key is
-    ' deleted, so later tests would still list these products: the deleted keys are forgotten.
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Catalogo.catalogoDataSet.Clear()
-        Dim chaves = CType(Type.GetType("Microsoft.Win32.KeyHandler")?.GetField("dir_to_handler", BindingFlags.NonPublic Or BindingFlags.Static)?.GetValue(Nothing), Hashtable)
-        For Each pasta In If(chaves?.Keys.Cast(Of String).Where(Function(p) Not Directory.Exists(p)).ToList, New List(Of String))
-            chaves.Remove(pasta)
-        Next
-    End Sub
 
     ''' <summary>The main window, loaded over the test's catalogue.</summary>
     Private Function AbreMainForm() As MainForm
