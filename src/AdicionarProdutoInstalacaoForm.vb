@@ -98,6 +98,10 @@ Public Class AdicionarProdutoInstalacaoForm
 
     Private Sub session_SetupComplete()
 
+        ' This must be set before DialogResult and Close, or FormClosing cancels the close (setting
+        ' DialogResult on a modal form already starts closing it).
+        Complete = True
+
         If String.IsNullOrEmpty(session.ErrorStatus) Then
             MainForm.AdicionarProdutos_InstalouSucessoForm = New AdicionarProdutoPosInstalacaoSucessoForm(produtoSelecionadoDataRow, versaoSelecionadaDataRow) With {.Location = Me.Location}
             DialogResult = DialogResult.OK
@@ -108,8 +112,6 @@ Public Class AdicionarProdutoInstalacaoForm
             DialogResult = DialogResult.Abort
         End If
 
-        ' This must be set before Close, or FormClosing cancels the close.
-        Complete = True
         Me.Close()
 
     End Sub
