@@ -55,6 +55,27 @@ Friend Module AdicionarAjuda
         botao.BeginInvoke(New Action(Sub() CType(botao, Object).PerformClick()))
     End Sub
 
+    ''' <summary>
+    ''' For a Condutor: on a find-installer form (of a product or of a requisite) that found no
+    ''' installer on this computer, chooses the download and clicks Continuar whenever it is enabled.
+    ''' </summary>
+    Sub BaixaEContinua(f As Form)
+        Dim local, baixar As RadioButton, continuar As Control
+        If TypeOf f Is AdicionarProdutoEncontrarInstaladorForm Then
+            Dim busca = CType(f, AdicionarProdutoEncontrarInstaladorForm)
+            local = busca.InstaladorLocalRadioButton : baixar = busca.FazerDownloadRadioButton : continuar = busca.NextSimpleButton
+        ElseIf TypeOf f Is RequisitosEncontrarInstaladorForm Then
+            Dim busca = CType(f, RequisitosEncontrarInstaladorForm)
+            local = busca.InstaladorLocalRadioButton : baixar = busca.FazerDownloadRadioButton : continuar = busca.NextSimpleButton
+        Else
+            Return
+        End If
+        If local.Text.StartsWith("Não foi possível") Then
+            If Not baixar.Checked Then baixar.PerformClick()
+            If continuar.Enabled Then ClicaDepois(continuar)
+        End If
+    End Sub
+
     ''' <summary>An executable shell script (a host program given by the test).</summary>
     Function Script(caminho As String, corpo As String) As String
         Directory.CreateDirectory(Path.GetDirectoryName(caminho))
@@ -74,13 +95,15 @@ Friend Module AdicionarAjuda
 
     ''' <summary>
     ''' Acts on the program's dialogs while it lives: at each tick the action sees every visible
-    ''' form. Actions must not block (use ClicaDepois), as a click may open a modal dialog.
+    ''' form. Actions must not block (use ClicaDepois), as a click may open a modal dialog. After a
+    ''' minute it cancels the dialogs, so a stuck flow fails instead of hanging the run.
     ''' </summary>
     Friend Class Condutor
         Implements IDisposable
 
         Private ReadOnly acao As Action(Of Form)
         Private WithEvents relogio As New System.Windows.Forms.Timer With {.Interval = 150}
+        Private ReadOnly limite As DateTime = DateTime.Now.AddMinutes(1)
 
         Sub New(acao As Action(Of Form))
             Me.acao = acao
@@ -89,7 +112,7 @@ Friend Module AdicionarAjuda
 
         Private Sub relogio_Tick(sender As Object, e As EventArgs) Handles relogio.Tick
             For Each forma In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToList
-                acao(forma)
+                If DateTime.Now > limite Then forma.DialogResult = DialogResult.Cancel Else acao(forma)
             Next
         End Sub
 

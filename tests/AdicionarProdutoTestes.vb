@@ -35,11 +35,7 @@ Public Class AdicionarProdutoTestes
                 Dim viuInstalacao = False
                 Using condutor As New Condutor(
                     Sub(f)
-                        Dim req = TryCast(f, RequisitosEncontrarInstaladorForm)
-                        If req IsNot Nothing AndAlso req.InstaladorLocalRadioButton.Text.StartsWith("Não foi possível") Then
-                            If Not req.FazerDownloadRadioButton.Checked Then req.FazerDownloadRadioButton.PerformClick()
-                            If req.NextSimpleButton.Enabled Then ClicaDepois(req.NextSimpleButton)
-                        End If
+                        BaixaEContinua(f)
                         ' What the requisite's installer leaves in the registry.
                         If TypeOf f Is RequisitosInstalacaoForm AndAlso Not viuInstalacao Then
                             viuInstalacao = True
