@@ -6,6 +6,44 @@ Imports DevExpress.XtraGrid.Views.Grid
 
 Friend Module AdicionarAjuda
 
+    ''' <summary>
+    ''' A fresh data folder with the server's catalogue loaded, and no registry key that an earlier
+    ''' test removed still seen.
+    ''' </summary>
+    Function NovoInicio() As String
+        Dim pasta = NovaPastaComum()
+        CarregaCatalogoDoServidor()
+        EsqueceChavesApagadas()
+        Return pasta
+    End Function
+
+    ''' <summary>
+    ''' Mono's registry keeps each key it opened in memory, under the name it was opened by; as
+    ''' RegistryHelper opens upgrade codes with a trailing backslash, deleting the key does not drop
+    ''' that entry, and a product a test removed stays installed for the rest of the run. Drops the
+    ''' entries of keys no longer on disk.
+    ''' </summary>
+    Sub EsqueceChavesApagadas()
+        Dim tipo = GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
+        Dim cache = CType(tipo.GetField("dir_to_handler", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Hashtable)
+        SyncLock tipo
+            For Each pasta In cache.Keys.Cast(Of String).Where(Function(d) Not Directory.Exists(d)).ToList
+                cache.Remove(pasta)
+            Next
+        End SyncLock
+    End Sub
+
+    ''' <summary>Registry keys of a test, removed on Dispose and forgotten by Mono's registry too.</summary>
+    Friend Class RegistroLimpo
+        Inherits Registro
+        Implements IDisposable
+
+        Public Shadows Sub Dispose() Implements IDisposable.Dispose
+            MyBase.Dispose()
+            EsqueceChavesApagadas()
+        End Sub
+    End Class
+
     ''' <summary>The main window the forms reach as MainForm (its default instance).</summary>
     ReadOnly Property Janela As MainForm
         Get
@@ -13,9 +51,13 @@ Friend Module AdicionarAjuda
         End Get
     End Property
 
-    ''' <summary>Drops the default instance, so the next test gets a fresh one.</summary>
+    ''' <summary>
+    ''' Leaves the program as a new start finds it: no main window (the next test gets a fresh one)
+    ''' and no catalogue in memory.
+    ''' </summary>
     Sub FechaJanela()
         VelriVan.My.MyProject.Forms.MainForm = Nothing
+        Catalogo.catalogoDataSet.Clear()
     End Sub
 
     ''' <summary>The main window's table of installed products, as its Adicionar button hands it on.</summary>
@@ -78,8 +120,12 @@ Friend Module AdicionarAjuda
 
     ''' <summary>An executable shell script (a host program given by the test).</summary>
     Function Script(caminho As String, corpo As String) As String
+        Return Executavel(caminho, Text.Encoding.UTF8.GetBytes("#!/bin/sh" & vbLf & corpo & vbLf))
+    End Function
+
+    Function Executavel(caminho As String, conteudo As Byte()) As String
         Directory.CreateDirectory(Path.GetDirectoryName(caminho))
-        File.WriteAllText(caminho, "#!/bin/sh" & vbLf & corpo & vbLf)
+        File.WriteAllBytes(caminho, conteudo)
         Process.Start("chmod", "+x """ & caminho & """").WaitForExit()
         Return caminho
     End Function

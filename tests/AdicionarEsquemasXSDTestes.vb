@@ -3,8 +3,7 @@ Public Class AdicionarEsquemasXSDTestes
 
     <Fact>
     Sub CriaAPastaBaixaEInstalaComAPPDIRNela()
-        Dim pasta = NovaPastaComum()
-        CarregaCatalogoDoServidor()
+        Dim pasta = NovoInicio()
         Dim destino = pasta & "Esquemas XSD/NFE 20"
         Dim produto = AdicionarAjuda.Produto("VALVIVEX Esquemas XSD")
         Using respostas As New Respostas(DialogResult.Yes), esquemas As New RequisitosInstalacaoEsquemasXSD(produto, UltimaVersao(produto))

@@ -6,8 +6,7 @@ Public Class AdicionarMySQLTestes
 
     <Fact>
     Sub ComOInstallerAtualRodaAAtualizacaoDoConsoleEOInstaller()
-        Dim pasta = NovaPastaComum()
-        CarregaCatalogoDoServidor()
+        Dim pasta = NovoInicio()
         ' Where the form looks for MySQL Installer (Program Files (x86) is empty under Mono).
         Dim pastaMySQL = (Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86) & "\MySQL\MySQL Installer for Windows\").Replace("\"c, "/"c)
         Dim raiz = pastaMySQL.TrimEnd("/"c)
@@ -18,7 +17,7 @@ Public Class AdicionarMySQLTestes
         Dim chamadas = pasta & "chamadas"
         Script(pastaMySQL & "MySQLInstallerConsole.exe", "echo ""console $*"" >> '" & chamadas & "'")
         Script(pastaMySQL & "MySQLInstaller.exe", "echo ""installer $*"" >> '" & chamadas & "'")
-        Using registro As New Registro, requisitos As New RequisitosGerenciamentoMySQLForm
+        Using registro As New RegistroLimpo, requisitos As New RequisitosGerenciamentoMySQLForm
             Try
                 registro.Produto(Installer, InstallerProduto, "DisplayVersion", "1.6.0.0")
                 requisitos.Show()
@@ -47,6 +46,47 @@ Public Class AdicionarMySQLTestes
                 Else
                     Directory.Delete(raiz, True)
                 End If
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub SemOInstallerPedeInstalarEOBaixaDoMySQLDeVersaoAntigaPedeAtualizar()
+        Dim pasta = NovoInicio()
+        Using registro As New RegistroLimpo, requisitos As New RequisitosGerenciamentoMySQLForm
+            Try
+                requisitos.Show()
+                Dim lista = requisitos.RequisitosGridView
+                Esperar(Function() Not IsDBNull(If(lista.GetRowCellValue(0, "StatusAcoes"), DBNull.Value)) AndAlso Not requisitos.RequisitosBackgroundWorker.IsBusy)
+                Assert.Equal("Nenhuma", lista.GetRowCellValue(0, "VersaoInstalada"))
+                Assert.Same(requisitos.AcoesInstalarRepositoryItemButtonEdit, EditorDaCelula(lista, 0, requisitos.AcoesGridColumn))
+                Assert.False(requisitos.NextSimpleButton.Enabled)
+                ' Instalar: found by its SHA1 once downloaded from MySQL's server, then installed.
+                Dim instalou = False
+                Using condutor As New Condutor(
+                    Sub(f)
+                        BaixaEContinua(f)
+                        If TypeOf f Is RequisitosInstalacaoForm AndAlso Not instalou Then
+                            instalou = True
+                            registro.Produto(Installer, InstallerProduto, "DisplayVersion", "1.6.0.0")
+                        End If
+                    End Sub)
+                    ClicaCelula(lista, 0, requisitos.AcoesGridColumn)
+                End Using
+                Assert.True(instalou)
+                Assert.Equal("2C8506C9AA6DB995F3276596957A83BAA097966F", retornaSHA1Arquivo(pasta & "Downloads/mysql-installer-community-1.6.0.0.msi"))
+                Esperar(Function() requisitos.NextSimpleButton.Enabled)
+                Assert.Equal("1.6.0.0", lista.GetRowCellValue(0, "VersaoInstalada"))
+                ' An older MySQL Installer asks for Atualizar, and does not hold Continuar back.
+                registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & InstallerProduto, "DisplayVersion", "1.5.0.0")
+                Using antigo As New RequisitosGerenciamentoMySQLForm
+                    antigo.Show()
+                    Esperar(Function() antigo.NextSimpleButton.Enabled)
+                    Assert.Equal("1.5.0.0", antigo.RequisitosGridView.GetRowCellValue(0, "VersaoInstalada"))
+                    Assert.Same(antigo.AcoesAtualizarRepositoryItemButtonEdit, EditorDaCelula(antigo.RequisitosGridView, 0, antigo.AcoesGridColumn))
+                End Using
+            Finally
+                FechaJanela()
             End Try
         End Using
     End Sub

@@ -7,10 +7,9 @@ Public Class AdicionarProdutoTestes
 
     <Fact>
     Sub AdicionaOExemploInstalandoSeuRequisitoEBaixandoOInstalador()
-        Dim pasta = NovaPastaComum()
-        CarregaCatalogoDoServidor()
+        Dim pasta = NovoInicio()
         Dim formas As New List(Of Form)
-        Using registro As New Registro
+        Using registro As New RegistroLimpo
             Try
                 ' Catalogue: the user checks VALVIVEX Exemplo and goes on.
                 Dim escolha As New AdicionarProdutoPrincipalForm(ProdutosInstalados())
@@ -82,4 +81,201 @@ Public Class AdicionarProdutoTestes
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Sub CatalogoEscondeOInstaladorEOsNaoAdicionaveisERecusaOInstalado()
+        NovoInicio()
+        ' The tool is left out by its name, MySQL Server by NaoAdicionavel; Esquemas XSD lacks an MD5.
+        Produto("VALVIVEX Instalador")("NaoAdicionavel") = False
+        Produto("MySQL Server 5.7")("NaoAdicionavel") = True
+        UltimaVersao(Produto("VALVIVEX Esquemas XSD"))("MD5") = DBNull.Value
+        Using registro As New RegistroLimpo
+            registro.Produto(Exemplo, ExemploProduto, "DisplayVersion", "1.0.0")
+            Using escolha As New AdicionarProdutoPrincipalForm(ProdutosInstalados())
+                Try
+                    escolha.Show()
+                    Dim grade = escolha.CatalogoProdutosGridView, selecao = escolha.SelecaoGridColumn
+                    Assert.Equal({"VALVIVEX Exemplo", "VALVIVEX Backup", "VALVIVEX Esquemas XSD", Nothing}, Enumerable.Range(0, 4).Select(Function(h) grade.GetRowCellValue(h, "Nome")))
+                    ClicaCelula(grade, 0, selecao)
+                    Assert.NotEqual(True, grade.GetRowCellValue(0, "Selecao"))
+                    Assert.False(escolha.NextSimpleButton.Enabled)
+                    ClicaCelula(grade, 2, selecao)
+                    Assert.Equal("Não será possível instalar este produto. Contate a administração!", escolha.LabelControl2.Text)
+                    Assert.False(escolha.NextSimpleButton.Enabled)
+                    ' Checking another product unchecks the first; unchecking it leaves nothing to go on with.
+                    ClicaCelula(grade, 1, selecao)
+                    Assert.True(escolha.NextSimpleButton.Enabled)
+                    Assert.Equal({False, True, False}, Enumerable.Range(0, 3).Select(Function(h) grade.GetRowCellValue(h, "Selecao").Equals(True)))
+                    ClicaCelula(grade, 1, selecao)
+                    Assert.False(escolha.NextSimpleButton.Enabled)
+                Finally
+                    FechaJanela()
+                End Try
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Sub RequisitoDeOutraVersaoPedeAtualizarEDetemSoQuandoForcadoSemRequisitoSegueDireto()
+        NovoInicio()
+        Dim exemplo = Produto("VALVIVEX Exemplo"), ligacao = Catalogo.catalogoDataSet.Tables("RequisitosProdutos").Rows(0)
+        Using registro As New RegistroLimpo
+            registro.Produto(Requisito, "{0A4E2C6B-3F1D-4B8A-9C57-E1D2F3A4B5C6}", "DisplayVersion", "1.5.0")
+            Try
+                For Each forcada In {False, True}
+                    ligacao("ForcaVersao") = forcada
+                    Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, exemplo, UltimaVersao(exemplo))
+                        requisitos.Show()
+                        Dim lista = requisitos.RequisitosGridView
+                        Esperar(Function() Not IsDBNull(If(lista.GetRowCellValue(0, "StatusAcoes"), DBNull.Value)) AndAlso Not requisitos.RequisitosBackgroundWorker.IsBusy)
+                        Assert.Equal("1.5.0", lista.GetRowCellValue(0, "VersaoInstalada"))
+                        Assert.Same(requisitos.AcoesAtualizarRepositoryItemButtonEdit, EditorDaCelula(lista, 0, requisitos.AcoesGridColumn))
+                        Assert.Equal(Not forcada, requisitos.NextSimpleButton.Enabled)
+                    End Using
+                Next
+                ' A product without requisites goes straight on to finding its installer.
+                Dim backup = Produto("VALVIVEX Backup")
+                Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, backup, UltimaVersao(backup))
+                    requisitos.Show()
+                    Esperar(Function() Janela.AdicionarProdutos_EncontrarForm IsNot Nothing)
+                    Assert.Equal(DialogResult.OK, requisitos.DialogResult)
+                End Using
+            Finally
+                ligacao("ForcaVersao") = False
+                FechaJanela()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub DownloadQueFalhaETentadoDeNovoPorContinuar()
+        NovoInicio()
+        Dim exemplo = Produto("VALVIVEX Exemplo")
+        Dim versao = UltimaVersao(exemplo).Table.Copy().Rows.Find(New Object() {AdicionarProdutoTestes.Exemplo, ExemploProduto})
+        versao("ArquivoInstalador") = Guid.NewGuid().ToString("N") & ".msi"
+        Dim noServidor = Path.Combine(PastaServidor, "Instalador", "Instaladores", "VALVIVEX Exemplo", "1.0.0", versao("ArquivoInstalador"))
+        Using busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
+            Try
+                busca.Show()
+                Esperar(Function() busca.InstaladorLocalRadioButton.Text.StartsWith("Não foi possível"))
+                busca.FazerDownloadRadioButton.PerformClick()
+                busca.NextSimpleButton.PerformClick()
+                Esperar(Function() busca.NextSimpleButton.Enabled)
+                Assert.StartsWith("O download falhou!", busca.LabelControl1.Text)
+                ' The server has it now: Continuar downloads it again.
+                File.WriteAllText(noServidor, "instalador")
+                versao("MD5") = retornaMD5Arquivo(noServidor)
+                busca.NextSimpleButton.PerformClick()
+                Assert.False(busca.NextSimpleButton.Enabled)
+                Esperar(Function() busca.NextSimpleButton.Enabled)
+                Assert.StartsWith("O download foi concluído!", busca.LabelControl1.Text)
+                busca.NextSimpleButton.PerformClick()
+                Assert.NotNull(Janela.AdicionarProdutos_VerificarForm)
+            Finally
+                File.Delete(noServidor)
+                FechaJanela()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub InstaladorComMD5ErradoNaoEAceitoOCertoNestePCE()
+        Dim pasta = NovoInicio()
+        Dim exemplo = Produto("VALVIVEX Exemplo"), versao = UltimaVersao(exemplo)
+        Dim local = pasta & "Instaladores/VALVIVEXExemplo.msi", baixado = pasta & "Downloads/VALVIVEXExemplo.msi"
+        For Each arquivo In {local, baixado}
+            Directory.CreateDirectory(Path.GetDirectoryName(arquivo))
+            File.WriteAllText(arquivo, "outro")
+        Next
+        Try
+            Using respostas As New Respostas, busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
+                busca.Show()
+                Esperar(Function() busca.InstaladorLocalRadioButton.Text.StartsWith("Não foi possível"))
+                busca.FazerDownloadRadioButton.PerformClick()
+                busca.NextSimpleButton.PerformClick()
+                Assert.StartsWith("Foi encontrado um arquivo na pasta de download", respostas.Textos.Single())
+                Esperar(Function() busca.NextSimpleButton.Enabled)
+                Assert.Equal(versao("MD5"), retornaMD5Arquivo(baixado))
+            End Using
+            File.Copy(baixado, local, True)
+            Using busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
+                busca.Show()
+                Esperar(Function() busca.InstaladorLocalRadioButton.Checked)
+                Assert.StartsWith(pasta & "Instaladores", busca.InstaladorLocalRadioButton.Tag)
+                busca.NextSimpleButton.PerformClick()
+                Assert.NotNull(Janela.AdicionarProdutos_VerificarForm)
+            End Using
+        Finally
+            FechaJanela()
+        End Try
+    End Sub
+
+    <Fact>
+    Sub VerificacaoPedeParaFecharOBackupEmExecucao()
+        Dim pasta = NovoInicio()
+        Dim backup = Produto("VALVIVEX Backup")
+        Dim stubs = Path.GetDirectoryName(GetType(AdicionarProdutoTestes).Assembly.Location)
+        Do Until File.Exists(Path.Combine(stubs, "stubs", "VALVIVEXBackup"))
+            stubs = Path.GetDirectoryName(stubs)
+        Loop
+        ' The stand-in runs through "/usr/bin/env bash", so its process is named bash: it is run here
+        ' by a copy of bash named VALVIVEXBackup, the name the check looks for.
+        Dim bash = Executavel(pasta & "VALVIVEXBackup", File.ReadAllBytes("/bin/bash"))
+        Dim processo = Process.Start(bash, """" & Path.Combine(stubs, "stubs", "VALVIVEXBackup") & """")
+        Using verificacao As New AdicionarProdutoVerificacaoForm(backup, UltimaVersao(backup), "VALVIVEXBackup-4.0.131.msi")
+            Try
+                verificacao.Show()
+                Esperar(Function() verificacao.InfoLabelControl.Text = "Há algo que precisa de sua atenção antes da instalação!")
+                Assert.False(verificacao.NextSimpleButton.Enabled)
+                verificacao.VALVIVEXBackup_FinalizarSimpleButton.PerformClick()
+                Esperar(Function() verificacao.NextSimpleButton.Enabled)
+                Assert.True(processo.HasExited)
+                Assert.Null(Janela.AdicionarProdutos_InstalarForm)
+                verificacao.NextSimpleButton.PerformClick()
+                Assert.NotNull(Janela.AdicionarProdutos_InstalarForm)
+            Finally
+                If Not processo.HasExited Then processo.Kill()
+                FechaJanela()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub InstalacaoSemOMsiFalhaComOLogOutroInstaladorValePeloCodigoDeSaida()
+        Dim pasta = NovoInicio()
+        Dim msi = pasta & Guid.NewGuid().ToString("N") & ".msi"
+        Dim log = Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(msi) & ".log")
+        Try
+            Assert.Equal(DialogResult.Abort, Instala(msi))
+            Using falha = Janela.AdicionarProdutos_InstalouFalhaForm
+                falha.Show()
+                Assert.True(falha.SimpleButton1.Visible)
+            End Using
+            Assert.Contains(msi, File.ReadAllText(log))
+            Assert.Equal(DialogResult.OK, Instala(Script(pasta & "instalador.exe", "exit 0")))
+            Assert.NotNull(Janela.AdicionarProdutos_InstalouSucessoForm)
+            Assert.Equal(DialogResult.Abort, Instala(Script(pasta & "instalador.exe", "exit 3")))
+            Using falha = Janela.AdicionarProdutos_InstalouFalhaForm
+                falha.Show()
+                Assert.False(falha.SimpleButton1.Visible)
+            End Using
+        Finally
+            File.Delete(log)
+            FechaJanela()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Installs VALVIVEX Exemplo from the file given, as the pre-install check hands it on, with a
+    ''' fresh main window to take the result form.
+    ''' </summary>
+    Private Function Instala(arquivo As String) As DialogResult
+        VelriVan.My.MyProject.Forms.MainForm = Nothing
+        Dim exemplo = Produto("VALVIVEX Exemplo")
+        Using instalacao As New AdicionarProdutoInstalacaoForm(exemplo, UltimaVersao(exemplo), arquivo)
+            instalacao.Show()
+            Esperar(Function() instalacao.DialogResult <> DialogResult.None)
+            Return instalacao.DialogResult
+        End Using
+    End Function
 End Class
