@@ -222,7 +222,7 @@ Public Class AdicionarProdutoTestes
         ' by a copy of bash named VALVIVEXBackup, the name the check looks for.
         Dim bash = Executavel(pasta & "VALVIVEXBackup", File.ReadAllBytes("/bin/bash"))
         Dim processo = Process.Start(bash, """" & Path.Combine(stubs, "stubs", "VALVIVEXBackup") & """")
-        Using verificacao As New AdicionarProdutoVerificacaoForm(backup, UltimaVersao(backup), "VALVIVEXBackup-4.0.131.msi")
+        Using respostas As New Respostas, verificacao As New AdicionarProdutoVerificacaoForm(backup, UltimaVersao(backup), "VALVIVEXBackup-4.0.131.msi")
             Try
                 verificacao.Show()
                 Esperar(Function() verificacao.InfoLabelControl.Text = "Há algo que precisa de sua atenção antes da instalação!")
