@@ -1,0 +1,109 @@
+' What the self-update, update and removal tests share: small scripts standing in for host
+' programs (a browser opener, msiexec, an uninstaller, VALVIVEX Backup), a folder put first on
+' PATH, and a short-lived change to a file the server stand-in serves.
+Imports System.Reflection
+
+Friend Module ApoioAtualizarRemover
+
+    ''' <summary>A fresh folder for a test's scripts.</summary>
+    Function PastaDeScripts() As String
+        Dim pasta = Path.Combine(Path.GetTempPath(), "velrivan-t3-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(pasta)
+        Return pasta
+    End Function
+
+    ''' <summary>Writes an executable bash script and returns its path.</summary>
+    Function Script(pasta As String, nome As String, corpo As String) As String
+        Dim caminho = Path.Combine(pasta, nome)
+        File.WriteAllText(caminho, "#!/bin/bash" & vbLf & corpo & vbLf)
+        Process.Start(New ProcessStartInfo("chmod", "+x " & caminho) With {.UseShellExecute = False}).WaitForExit()
+        Return caminho
+    End Function
+
+    ''' <summary>Clicks a control that has no PerformClick (a label), as the mouse does.</summary>
+    Sub Clica(controle As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(controle, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Starts a script directly, so its process bears the script's name.</summary>
+    Function Inicia(caminho As String) As Process
+        Return Process.Start(New ProcessStartInfo(caminho) With {.UseShellExecute = False})
+    End Function
+
+    ''' <summary>Ends a process the test started, if it still runs.</summary>
+    Sub Encerra(processo As Process)
+        If processo IsNot Nothing AndAlso Not processo.HasExited Then processo.Kill() : processo.WaitForExit(5000)
+    End Sub
+
+    ''' <summary>Messages left in VALVIVEX Backup's channel after a test, removed again by Dispose.</summary>
+    Friend Class CanalDoBackup
+        Implements IDisposable
+        Private ReadOnly pasta As String = Path.Combine(Path.GetTempPath(), "VALVIVEXBackup")
+        Private ReadOnly antes As New HashSet(Of String)
+
+        Sub New()
+            If Directory.Exists(pasta) Then antes.UnionWith(Directory.GetFiles(pasta))
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Not Directory.Exists(pasta) Then Return
+            For Each mensagem In Directory.GetFiles(pasta).Where(Function(f) Not antes.Contains(f))
+                File.Delete(mensagem)
+            Next
+        End Sub
+    End Class
+
+    ''' <summary>Puts a folder first on PATH while it lives.</summary>
+    Friend Class NoPath
+        Implements IDisposable
+        Private ReadOnly anterior As String = Environment.GetEnvironmentVariable("PATH")
+
+        Sub New(pasta As String)
+            Environment.SetEnvironmentVariable("PATH", pasta & ":" & anterior)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Environment.SetEnvironmentVariable("PATH", anterior)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The server stand-in serves other text in one of its files (the folder is shared) until the
+    ''' program opens its next window, that is right after its request; then, or on Dispose at the
+    ''' latest, the original is put back. Both swaps are renames, so a reader never sees half a file.
+    ''' </summary>
+    Friend Class ArquivoDoServidor
+        Implements IDisposable
+        Private ReadOnly caminho As String
+        Private original As Byte()
+        Private ReadOnly janelas As Integer = Application.OpenForms.Count
+        Private WithEvents relogio As New System.Windows.Forms.Timer With {.Interval = 20}
+
+        Sub New(relativo As String, conteudo As String)
+            caminho = Path.Combine(PastaServidor, relativo)
+            original = File.ReadAllBytes(caminho)
+            Troca(Text.Encoding.UTF8.GetBytes(conteudo))
+            relogio.Start()
+        End Sub
+
+        Private Sub Troca(bytes As Byte())
+            Dim novo = caminho & ".t3-" & Guid.NewGuid().ToString("N")
+            File.WriteAllBytes(novo, bytes)
+            File.Replace(novo, caminho, Nothing)
+        End Sub
+
+        Private Sub relogio_Tick(sender As Object, e As EventArgs) Handles relogio.Tick
+            If Application.OpenForms.Count > janelas Then Restaura()
+        End Sub
+
+        Private Sub Restaura()
+            relogio.Stop()
+            If original IsNot Nothing Then Troca(original) : original = Nothing
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Restaura()
+            relogio.Dispose()
+        End Sub
+    End Class
+End Module

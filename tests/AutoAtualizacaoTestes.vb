@@ -1,0 +1,121 @@
+' Job 2, the self-update: AutoAtualizacao.AtualizaVelriVan with BaixandoAutoAtualizacao, and the
+' version label of MainForm that retries it.
+Public Class AutoAtualizacaoTestes
+
+    Private Shared ReadOnly Instalador As String = Path.Combine(PastaServidor, "Instalador", "VALVIVEXInstalador.exe")
+
+    ''' <summary>The server's versaoInstalador with the lines given.</summary>
+    Private Shared Function Versao(ParamArray linhas As String()) As ArquivoDoServidor
+        Return New ArquivoDoServidor(Path.Combine("Instalador", "versaoInstalador"), String.Join(vbLf, linhas))
+    End Function
+
+    <Fact>
+    Sub OutraVersaoNoServidorPerguntaBaixaConfereAbreEPedeSaida()
+        Dim pasta = NovaPastaComum()
+        ' Mono's shell cannot hand a file to xdg-open here (it fails with "Access denied"), so the
+        ' file is made executable ahead: the download keeps the mode and the shell runs it.
+        Dim baixado = Path.Combine(pasta, "VALVIVEXInstalador.exe")
+        Script(pasta, "VALVIVEXInstalador.exe", "")
+        Dim md5 = retornaMD5Arquivo(Instalador)
+        Dim progresso As Object = Nothing, info As String = Nothing
+        Dim falha, jaAtualizado, pediuSaida As Boolean
+        Try
+            Using janela As New Form, respostas As New Respostas(DialogResult.Yes), observador As New Timer With {.Interval = 20}
+                janela.Show()
+                ' Reads the download window's progress and text as it closes.
+                AddHandler observador.Tick, Sub()
+                                                Dim baixando = Application.OpenForms.OfType(Of BaixandoAutoAtualizacao).FirstOrDefault()
+                                                If baixando Is Nothing Then Return
+                                                observador.Stop()
+                                                AddHandler baixando.FormClosed, Sub()
+                                                                                    progresso = baixando.InfoProgressBarControl.EditValue
+                                                                                    info = baixando.InfoLabelControl.Text
+                                                                                End Sub
+                                            End Sub
+                observador.Start()
+                Using Versao("VALVIVEXInstalador.exe", "9.9.9.9", md5)
+                    Try
+                        pediuSaida = AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True)
+                    Finally
+                        ' Application.Exit left a quit message that would end the next modal
+                        ' window (a later test's message box) at once: it is taken up here.
+                        Application.DoEvents()
+                    End Try
+                End Using
+                Assert.True(pediuSaida)
+                Assert.False(jaAtualizado)
+                Assert.StartsWith("Uma nova versão do VALVIVEX Instalador foi encontrada!", respostas.Textos.Single())
+                Assert.Equal(100, CInt(progresso))
+                Assert.Equal("Abrindo o instalador...", info)
+                Assert.Equal(md5, retornaMD5Arquivo(baixado))
+                ' Application.Exit closed the windows that were open.
+                Assert.True(janela.IsDisposed)
+            End Using
+        Finally
+            VelriVan.My.MyProject.Forms.MainForm = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Sub RecusaNomeComCaminhoEArquivoQueNaoConfere()
+        Dim pasta = NovaPastaComum()
+        Dim falha, jaAtualizado As Boolean
+        Try
+            Using respostas As New Respostas(DialogResult.Yes)
+                Using Versao("../VALVIVEXInstalador.exe", "9.9.9.9", retornaMD5Arquivo(Instalador))
+                    Assert.False(AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True))
+                End Using
+                Assert.Equal("A atualização não foi efetuada!", respostas.Textos.Last())
+                Assert.Equal(2, respostas.Textos.Count)
+            End Using
+            ' A file that does not match its MD5 is offered again, then given up.
+            Using respostas As New Respostas(DialogResult.Yes, DialogResult.Yes, DialogResult.No)
+                Using Versao("VALVIVEXInstalador.exe", "9.9.9.9", "00000000000000000000000000000000")
+                    Assert.False(AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True))
+                End Using
+                Assert.Equal(4, respostas.Textos.Count)
+                Assert.All(respostas.Textos.Skip(1).Take(2), Sub(t) Assert.StartsWith("A validação de integridade da atualização falhou.", t))
+                Assert.Equal("A atualização não foi efetuada!", respostas.Textos(3))
+            End Using
+        Finally
+            VelriVan.My.MyProject.Forms.MainForm = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Sub RotuloDaVersaoTentaDeNovoSoAposFalhaDeConexao()
+        NovaPastaComum()
+        CarregaCatalogoDoServidor()
+        Dim proxy = Net.WebRequest.DefaultWebProxy
+        Try
+        Using principal As New MainForm, respostas As New Respostas
+            Dim rotulo = principal.VersaoSoftwareLabelControl
+            ' Nothing listens on port 9: the start's check fails to connect.
+            Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+            Try
+                principal.Show()
+            Finally
+                Net.WebRequest.DefaultWebProxy = proxy
+            End Try
+            Assert.True(rotulo.Appearance.Options.UseImage)
+            Assert.Empty(respostas.Textos)
+            ' The retry reaches the server, whose version is the program's own.
+            Clica(rotulo)
+            Assert.False(rotulo.Appearance.Options.UseImage)
+            Assert.Equal(Cursors.Default, rotulo.Cursor)
+            Dim mensagens = respostas.Textos.Count
+            ' Up to date, the label no longer checks.
+            Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+            Try
+                Clica(rotulo)
+            Finally
+                Net.WebRequest.DefaultWebProxy = proxy
+            End Try
+            Assert.Equal(mensagens, respostas.Textos.Count)
+        End Using
+        Finally
+            ' The next test starts with no catalogue loaded, as the program does.
+            Catalogo.catalogoDataSet.Clear()
+        End Try
+    End Sub
+End Class
