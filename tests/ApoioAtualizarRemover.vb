@@ -25,9 +25,18 @@ Friend Module ApoioAtualizarRemover
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(controle, {EventArgs.Empty})
     End Sub
 
-    ''' <summary>Starts a script directly, so its process bears the script's name.</summary>
-    Function Inicia(caminho As String) As Process
-        Return Process.Start(New ProcessStartInfo(caminho) With {.UseShellExecute = False})
+    ''' <summary>
+    ''' Starts a script as a process named VALVIVEXBackup. Mono names a process after its executable
+    ''' (/proc/PID/exe), which for a script started directly is bash; so the script runs under a
+    ''' copy of bash of that name.
+    ''' </summary>
+    Function IniciaComoBackup(script As String) As Process
+        Dim interprete = Path.Combine(PastaDeScripts(), "VALVIVEXBackup")
+        File.Copy("/bin/bash", interprete)
+        Process.Start(New ProcessStartInfo("chmod", "+x " & interprete) With {.UseShellExecute = False}).WaitForExit()
+        Dim processo = Process.Start(New ProcessStartInfo(interprete, script) With {.UseShellExecute = False})
+        Esperar(Function() Process.GetProcessesByName("VALVIVEXBackup").Any(Function(p) p.Id = processo.Id), 5)
+        Return processo
     End Function
 
     ''' <summary>Ends a process the test started, if it still runs.</summary>
