@@ -116,3 +116,23 @@ Friend Module ApoioAtualizarRemover
         End Sub
     End Class
 End Module
+
+''' <summary>
+''' The program reads an upgrade code's key by the path "...\PACKED\" (upper case, trailing
+''' backslash). Mono's registry keeps a key it read by that very path, and deleting it by another
+''' (as Registro does) leaves the old values visible in this process: a later test that registers
+''' another product code of the same upgrade code would see the earlier one. Disposed before
+''' Registro, this deletes the key by the program's path.
+''' </summary>
+Friend Class ChaveDoUpgradeCode
+    Implements IDisposable
+    Private ReadOnly caminho As String
+
+    Sub New(upgradeCode As String)
+        caminho = "SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UpgradeCodes\" & Geral.RegistryHelper.ConvertToRegistryFormat(Guid.Parse(upgradeCode)).ToUpper() & "\"
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Registry.LocalMachine.DeleteSubKeyTree(caminho, False)
+    End Sub
+End Class

@@ -10,7 +10,7 @@ Public Class AtualizarProdutoTestes
         CarregaCatalogoDoServidor()
         Dim backup As Process = Nothing
         Try
-            Using registro As New Registro
+            Using registro As New Registro, chave As New ChaveDoUpgradeCode(RemoverProdutoTestes.UpgradeBackup)
                 registro.Produto(RemoverProdutoTestes.UpgradeBackup, Backup130, "InstallLocation", "/opt/backup", "UninstallString", "MsiExec.exe /X" & Backup130)
                 Dim principal = VelriVan.My.MyProject.Forms.MainForm
                 Dim linha = RemoverProdutoTestes.MostraComFoco(principal, Backup130)

@@ -50,7 +50,7 @@ Public Class RemoverProdutoTestes
         Script(scripts, "MsiExec.exe", "echo ""$@"" > " & argumentos)
         Dim backup As Process = Nothing
         Try
-            Using registro As New Registro, caminho As New NoPath(scripts), canal As New CanalDoBackup
+            Using registro As New Registro, chave As New ChaveDoUpgradeCode(UpgradeBackup), caminho As New NoPath(scripts), canal As New CanalDoBackup
                 registro.Produto(UpgradeBackup, Backup131, "InstallLocation", "/opt/backup", "UninstallString", "MsiExec.exe /X" & Backup131)
                 backup = IniciaComoBackup(StubBackup)
                 Dim principal = VelriVan.My.MyProject.Forms.MainForm
