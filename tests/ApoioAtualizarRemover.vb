@@ -1,14 +1,18 @@
 ' What the self-update, update and removal tests share: small scripts standing in for host
-' programs (a browser opener, msiexec, an uninstaller, VALVIVEX Backup), a folder put first on
-' PATH, and a short-lived change to a file the server stand-in serves.
+' programs (msiexec, an uninstaller, VALVIVEX Backup), a folder put first on PATH, a short-lived
+' change to a file the server stand-in serves, and a base class that cleans up after each test.
 Imports System.Reflection
 
 Friend Module ApoioAtualizarRemover
 
-    ''' <summary>A fresh folder for a test's scripts.</summary>
+    Private ReadOnly Pastas As New List(Of String)
+    Private ReadOnly Processos As New List(Of Process)
+
+    ''' <summary>A fresh folder for a test's scripts, removed after the test.</summary>
     Function PastaDeScripts() As String
         Dim pasta = Path.Combine(Path.GetTempPath(), "velrivan-t3-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(pasta)
+        Pastas.Add(pasta)
         Return pasta
     End Function
 
@@ -35,13 +39,30 @@ Friend Module ApoioAtualizarRemover
         File.Copy("/bin/bash", interprete)
         Process.Start(New ProcessStartInfo("chmod", "+x " & interprete) With {.UseShellExecute = False}).WaitForExit()
         Dim processo = Process.Start(New ProcessStartInfo(interprete, script) With {.UseShellExecute = False})
+        Processos.Add(processo)
         Esperar(Function() Process.GetProcessesByName("VALVIVEXBackup").Any(Function(p) p.Id = processo.Id), 5)
         Return processo
     End Function
 
-    ''' <summary>Ends a process the test started, if it still runs.</summary>
-    Sub Encerra(processo As Process)
-        If processo IsNot Nothing AndAlso Not processo.HasExited Then processo.Kill() : processo.WaitForExit(5000)
+    ''' <summary>
+    ''' After each test: ends the processes and removes the folders it started, its data folder and
+    ''' the installer session's log; unloads the catalogue and the default main window, so the next
+    ''' test starts as the program does.
+    ''' </summary>
+    Sub Limpa()
+        For Each processo In Processos.Where(Function(p) Not p.HasExited)
+            processo.Kill()
+            processo.WaitForExit(5000)
+        Next
+        Processos.Clear()
+        VelriVan.My.MyProject.Forms.MainForm = Nothing
+        Catalogo.catalogoDataSet.Clear()
+        If Geral.pastaComum.Contains("velrivan-") Then Pastas.Add(Geral.pastaComum)
+        For Each pasta In Pastas.Where(AddressOf Directory.Exists)
+            Directory.Delete(pasta, True)
+        Next
+        Pastas.Clear()
+        File.Delete(Path.Combine(Path.GetTempPath(), "VALVIVEXBackup-4.0.131.log"))
     End Sub
 
     ''' <summary>Messages left in VALVIVEX Backup's channel after a test, removed again by Dispose.</summary>
@@ -134,5 +155,14 @@ Friend Class ChaveDoUpgradeCode
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Registry.LocalMachine.DeleteSubKeyTree(caminho, False)
+    End Sub
+End Class
+
+''' <summary>Test classes that clean up after each of their tests (xunit disposes each instance).</summary>
+Public MustInherit Class TesteQueLimpa
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Limpa()
     End Sub
 End Class

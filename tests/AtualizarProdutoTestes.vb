@@ -1,6 +1,7 @@
 ' Job 8, updating a product: the forms MainForm's Atualizar chains, each driven as a window of
 ' its own, for VALVIVEX Backup 4.0.130 -> 4.0.131.
 Public Class AtualizarProdutoTestes
+    Inherits TesteQueLimpa
 
     Private Const Backup130 = "{C423549F-CC1B-487A-82F9-166504C563A6}"
 
@@ -8,57 +9,50 @@ Public Class AtualizarProdutoTestes
     Sub Backup130EBaixadoSoPodeSerForcadoEEAtualizado()
         Dim pasta = NovaPastaComum()
         CarregaCatalogoDoServidor()
-        Dim backup As Process = Nothing
-        Try
-            Using registro As New Registro, chave As New ChaveDoUpgradeCode(RemoverProdutoTestes.UpgradeBackup)
-                registro.Produto(RemoverProdutoTestes.UpgradeBackup, Backup130, "InstallLocation", "/opt/backup", "UninstallString", "MsiExec.exe /X" & Backup130)
-                Dim principal = VelriVan.My.MyProject.Forms.MainForm
-                Dim linha = RemoverProdutoTestes.MostraComFoco(principal, Backup130)
-                Assert.True(CBool(linha("Atualizavel")))
-                Assert.True(principal.AtualizarProdutoSimpleButton.Enabled)
+        Using registro As New Registro, chave As New ChaveDoUpgradeCode(RemoverProdutoTestes.UpgradeBackup)
+            registro.Produto(RemoverProdutoTestes.UpgradeBackup, Backup130, "InstallLocation", "/opt/backup", "UninstallString", "MsiExec.exe /X" & Backup130)
+            Dim principal = VelriVan.My.MyProject.Forms.MainForm
+            Dim linha = RemoverProdutoTestes.MostraComFoco(principal, Backup130)
+            Assert.True(CBool(linha("Atualizavel")))
+            Assert.True(principal.AtualizarProdutoSimpleButton.Enabled)
 
-                principal.AtualizarProdutos_SumarioForm = New AtualizarProdutoSumarioForm(principal.ProdutosInstaladosGridView.GetFocusedDataRow)
-                Dim sumario = principal.AtualizarProdutos_SumarioForm
-                sumario.Show()
-                Assert.Equal("VALVIVEX Backup 4.0.130", sumario.VersaoInstaladaLabelControl.Text)
-                Assert.Equal("VALVIVEX Backup 4.0.131", sumario.VersaoAtualizadaLabelControl.Text)
-                sumario.NextSimpleButton.PerformClick()
+            principal.AtualizarProdutos_SumarioForm = New AtualizarProdutoSumarioForm(principal.ProdutosInstaladosGridView.GetFocusedDataRow)
+            Dim sumario = principal.AtualizarProdutos_SumarioForm
+            sumario.Show()
+            Assert.Equal("VALVIVEX Backup 4.0.130", sumario.VersaoInstaladaLabelControl.Text)
+            Assert.Equal("VALVIVEX Backup 4.0.131", sumario.VersaoAtualizadaLabelControl.Text)
+            sumario.NextSimpleButton.PerformClick()
 
-                ' Backup has no requisites: the window passes on by itself.
-                Dim requisitos = principal.AtualizarProdutos_RequisitosForm
-                requisitos.Show()
-                Esperar(Function() requisitos.DialogResult = DialogResult.OK)
+            ' Backup has no requisites: the window passes on by itself.
+            Dim requisitos = principal.AtualizarProdutos_RequisitosForm
+            requisitos.Show()
+            Esperar(Function() requisitos.DialogResult = DialogResult.OK)
 
-                Dim encontrar = principal.AtualizarProdutos_EncontrarForm
-                encontrar.Show()
-                Esperar(Function() Not encontrar.EncontrarInstaladorLocalBackgroundWorker.IsBusy)
-                encontrar.FazerDownloadRadioButton.Checked = True
-                encontrar.NextSimpleButton.PerformClick()
-                Esperar(Function() encontrar.NextSimpleButton.Enabled)
-                Assert.Equal(100, CInt(encontrar.DownloadProgressBarControl.EditValue))
-                Assert.Equal("15B01685EB4CF33B8EF405ED40AC13A2", retornaMD5Arquivo(Path.Combine(pasta, "Downloads", "VALVIVEXBackup-4.0.131.msi")))
-                encontrar.NextSimpleButton.PerformClick()
+            Dim encontrar = principal.AtualizarProdutos_EncontrarForm
+            encontrar.Show()
+            Esperar(Function() Not encontrar.EncontrarInstaladorLocalBackgroundWorker.IsBusy)
+            encontrar.FazerDownloadRadioButton.Checked = True
+            encontrar.NextSimpleButton.PerformClick()
+            Esperar(Function() encontrar.NextSimpleButton.Enabled)
+            Assert.Equal(100, CInt(encontrar.DownloadProgressBarControl.EditValue))
+            Assert.Equal("15B01685EB4CF33B8EF405ED40AC13A2", retornaMD5Arquivo(Path.Combine(pasta, "Downloads", "VALVIVEXBackup-4.0.131.msi")))
+            encontrar.NextSimpleButton.PerformClick()
 
-                ' A running 4.0.130 cannot be asked to close: only forcing is offered.
-                backup = IniciaComoBackup(RemoverProdutoTestes.StubBackup)
-                Dim verificar = principal.AtualizarProdutos_VerificarForm
-                verificar.Show()
-                Esperar(Function() verificar.VALVIVEXBackup_EmExecucaoPanelControl.Visible)
-                Assert.False(verificar.VALVIVEXBackup_FinalizarSimpleButton.Visible)
-                verificar.VALVIVEXBackup_ForcaDesinstalacaoSimpleButton.PerformClick()
+            ' A running 4.0.130 cannot be asked to close: only forcing is offered.
+            IniciaComoBackup(RemoverProdutoTestes.StubBackup)
+            Dim verificar = principal.AtualizarProdutos_VerificarForm
+            verificar.Show()
+            Esperar(Function() verificar.VALVIVEXBackup_EmExecucaoPanelControl.Visible)
+            Assert.False(verificar.VALVIVEXBackup_FinalizarSimpleButton.Visible)
+            verificar.VALVIVEXBackup_ForcaDesinstalacaoSimpleButton.PerformClick()
 
-                Dim atualizar = principal.AtualizarProdutos_AtualizarForm
-                atualizar.Show()
-                Esperar(Function() atualizar.DialogResult <> DialogResult.None)
-                Assert.Equal(DialogResult.OK, atualizar.DialogResult)
-                Assert.NotNull(principal.AtualizarProdutos_AtualizouSucessoForm)
-                Assert.Null(principal.AtualizarProdutos_AtualizouFalhaForm)
-            End Using
-        Finally
-            Encerra(backup)
-            VelriVan.My.MyProject.Forms.MainForm = Nothing
-            Catalogo.catalogoDataSet.Clear()
-        End Try
+            Dim atualizar = principal.AtualizarProdutos_AtualizarForm
+            atualizar.Show()
+            Esperar(Function() atualizar.DialogResult <> DialogResult.None)
+            Assert.Equal(DialogResult.OK, atualizar.DialogResult)
+            Assert.NotNull(principal.AtualizarProdutos_AtualizouSucessoForm)
+            Assert.Null(principal.AtualizarProdutos_AtualizouFalhaForm)
+        End Using
     End Sub
 
     ''' <summary>The rows the check and update windows take: the installed product and its newest version.</summary>
@@ -73,49 +67,37 @@ Public Class AtualizarProdutoTestes
     Sub BackupQueNaoFechaEmDezSegundosEAvisado()
         NovaPastaComum()
         Dim scripts = PastaDeScripts()
-        Dim backup As Process = Nothing
-        Try
-            Using canal As New CanalDoBackup, respostas As New Respostas
-                backup = IniciaComoBackup(Script(scripts, "surdo", "while :; do sleep 0.2; done"))
-                Dim rows = Linhas("4.0.131")
-                Using verificar As New AtualizarProdutoVerificacaoForm(rows(0), rows(1), "/tmp/nao-usado.msi")
-                    verificar.Show()
-                    Esperar(Function() verificar.VALVIVEXBackup_FinalizarSimpleButton.Visible)
-                    verificar.VALVIVEXBackup_FinalizarSimpleButton.PerformClick()
-                    Esperar(Function() respostas.Textos.Count > 0, 20)
-                    Assert.StartsWith("Não foi possível finalizar o VALVIVEX Backup.", respostas.Textos.Single())
-                    Esperar(Function() verificar.VALVIVEXBackup_FinalizarSimpleButton.Enabled, 5)
-                    Assert.False(verificar.NextSimpleButton.Enabled)
-                    Assert.False(backup.HasExited)
-                End Using
+        Using canal As New CanalDoBackup, respostas As New Respostas
+            Dim backup = IniciaComoBackup(Script(scripts, "surdo", "while :; do sleep 0.2; done"))
+            Dim rows = Linhas("4.0.131")
+            Using verificar As New AtualizarProdutoVerificacaoForm(rows(0), rows(1), "/tmp/nao-usado.msi")
+                verificar.Show()
+                Esperar(Function() verificar.VALVIVEXBackup_FinalizarSimpleButton.Visible)
+                verificar.VALVIVEXBackup_FinalizarSimpleButton.PerformClick()
+                Esperar(Function() respostas.Textos.Count > 0, 20)
+                Assert.StartsWith("Não foi possível finalizar o VALVIVEX Backup.", respostas.Textos.Single())
+                Esperar(Function() verificar.VALVIVEXBackup_FinalizarSimpleButton.Enabled, 5)
+                Assert.False(verificar.NextSimpleButton.Enabled)
+                Assert.False(backup.HasExited)
             End Using
-        Finally
-            Encerra(backup)
-            VelriVan.My.MyProject.Forms.MainForm = Nothing
-            Catalogo.catalogoDataSet.Clear()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Sub PacoteSumidoAntesDaAtualizacaoLevaAFalha()
         NovaPastaComum()
-        Try
-            Dim rows = Linhas("4.0.130")
-            Dim principal = VelriVan.My.MyProject.Forms.MainForm
-            ' Backup is not running: the check passes on by itself.
-            Using verificar As New AtualizarProdutoVerificacaoForm(rows(0), rows(1), Path.Combine(Geral.pastaComum, "Downloads", "VALVIVEXBackup-4.0.131.msi"))
-                verificar.Show()
-                Esperar(Function() verificar.DialogResult = DialogResult.OK)
-            End Using
-            Dim atualizar = principal.AtualizarProdutos_AtualizarForm
-            atualizar.Show()
-            Esperar(Function() atualizar.DialogResult <> DialogResult.None)
-            Assert.Equal(DialogResult.Abort, atualizar.DialogResult)
-            Assert.NotNull(principal.AtualizarProdutos_AtualizouFalhaForm)
-            Assert.Null(principal.AtualizarProdutos_AtualizouSucessoForm)
-        Finally
-            VelriVan.My.MyProject.Forms.MainForm = Nothing
-            Catalogo.catalogoDataSet.Clear()
-        End Try
+        Dim rows = Linhas("4.0.130")
+        Dim principal = VelriVan.My.MyProject.Forms.MainForm
+        ' Backup is not running: the check passes on by itself.
+        Using verificar As New AtualizarProdutoVerificacaoForm(rows(0), rows(1), Path.Combine(Geral.pastaComum, "Downloads", "VALVIVEXBackup-4.0.131.msi"))
+            verificar.Show()
+            Esperar(Function() verificar.DialogResult = DialogResult.OK)
+        End Using
+        Dim atualizar = principal.AtualizarProdutos_AtualizarForm
+        atualizar.Show()
+        Esperar(Function() atualizar.DialogResult <> DialogResult.None)
+        Assert.Equal(DialogResult.Abort, atualizar.DialogResult)
+        Assert.NotNull(principal.AtualizarProdutos_AtualizouFalhaForm)
+        Assert.Null(principal.AtualizarProdutos_AtualizouSucessoForm)
     End Sub
 End Class

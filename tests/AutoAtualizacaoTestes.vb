@@ -1,6 +1,7 @@
 ' Job 2, the self-update: AutoAtualizacao.AtualizaVelriVan with BaixandoAutoAtualizacao, and the
 ' version label of MainForm that retries it.
 Public Class AutoAtualizacaoTestes
+    Inherits TesteQueLimpa
 
     Private Shared ReadOnly Instalador As String = Path.Combine(PastaServidor, "Instalador", "VALVIVEXInstalador.exe")
 
@@ -8,6 +9,17 @@ Public Class AutoAtualizacaoTestes
     Private Shared Function Versao(ParamArray linhas As String()) As ArquivoDoServidor
         Return New ArquivoDoServidor(Path.Combine("Instalador", "versaoInstalador"), String.Join(vbLf, linhas))
     End Function
+
+    ''' <summary>Runs the action with every web request failing to connect (nothing listens on port 9).</summary>
+    Private Shared Sub SemConexao(acao As Action)
+        Dim proxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Try
+            acao()
+        Finally
+            Net.WebRequest.DefaultWebProxy = proxy
+        End Try
+    End Sub
 
     <Fact>
     Sub OutraVersaoNoServidorPerguntaBaixaConfereAbreEPedeSaida()
@@ -17,105 +29,77 @@ Public Class AutoAtualizacaoTestes
         Dim baixado = Path.Combine(pasta, "VALVIVEXInstalador.exe")
         Script(pasta, "VALVIVEXInstalador.exe", "")
         Dim md5 = retornaMD5Arquivo(Instalador)
-        Dim progresso As Object = Nothing, info As String = Nothing
+        Dim info As String = Nothing
         Dim falha, jaAtualizado, pediuSaida As Boolean
-        Try
-            Using janela As New Form, respostas As New Respostas(DialogResult.Yes), observador As New Timer With {.Interval = 20}
-                janela.Show()
-                ' Reads the download window's progress and text as it closes.
-                AddHandler observador.Tick, Sub()
-                                                Dim baixando = Application.OpenForms.OfType(Of BaixandoAutoAtualizacao).FirstOrDefault()
-                                                If baixando Is Nothing Then Return
-                                                observador.Stop()
-                                                AddHandler baixando.FormClosed, Sub()
-                                                                                    progresso = baixando.InfoProgressBarControl.EditValue
-                                                                                    info = baixando.InfoLabelControl.Text
-                                                                                End Sub
-                                            End Sub
-                observador.Start()
-                Using Versao("VALVIVEXInstalador.exe", "9.9.9.9", md5)
-                    Try
-                        pediuSaida = AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True)
-                    Finally
-                        ' Application.Exit left a quit message that would end the next modal
-                        ' window (a later test's message box) at once: it is taken up here.
-                        Application.DoEvents()
-                    End Try
-                End Using
-                Assert.True(pediuSaida)
-                Assert.False(jaAtualizado)
-                Assert.StartsWith("Uma nova versão do VALVIVEX Instalador foi encontrada!", respostas.Textos.Single())
-                Assert.Equal(100, CInt(progresso))
-                Assert.Equal("Abrindo o instalador...", info)
-                Assert.Equal(md5, retornaMD5Arquivo(baixado))
-                ' Application.Exit closed the windows that were open.
-                Assert.True(janela.IsDisposed)
+        Using janela As New Form, respostas As New Respostas(DialogResult.Yes), observador As New Timer With {.Interval = 20}
+            janela.Show()
+            ' Reads the download window's text as it closes (its progress bar is not read: the
+            ' last progress report may come after the download's end).
+            AddHandler observador.Tick, Sub()
+                                            Dim baixando = Application.OpenForms.OfType(Of BaixandoAutoAtualizacao).FirstOrDefault()
+                                            If baixando Is Nothing Then Return
+                                            observador.Stop()
+                                            AddHandler baixando.FormClosed, Sub() info = baixando.InfoLabelControl.Text
+                                        End Sub
+            observador.Start()
+            Using Versao("VALVIVEXInstalador.exe", "9.9.9.9", md5)
+                Try
+                    pediuSaida = AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True)
+                Finally
+                    ' Application.Exit left a quit message that would end the next modal window (a
+                    ' later test's message box) at once: it is taken up here.
+                    Application.DoEvents()
+                End Try
             End Using
-        Finally
-            VelriVan.My.MyProject.Forms.MainForm = Nothing
-        End Try
+            Assert.True(pediuSaida)
+            Assert.False(jaAtualizado)
+            Assert.StartsWith("Uma nova versão do VALVIVEX Instalador foi encontrada!", respostas.Textos.Single())
+            Assert.Equal("Abrindo o instalador...", info)
+            Assert.Equal(md5, retornaMD5Arquivo(baixado))
+            ' Application.Exit closed the windows that were open.
+            Assert.True(janela.IsDisposed)
+        End Using
     End Sub
 
     <Fact>
     Sub RecusaNomeComCaminhoEArquivoQueNaoConfere()
-        Dim pasta = NovaPastaComum()
+        NovaPastaComum()
         Dim falha, jaAtualizado As Boolean
-        Try
-            Using respostas As New Respostas(DialogResult.Yes)
-                Using Versao("../VALVIVEXInstalador.exe", "9.9.9.9", retornaMD5Arquivo(Instalador))
-                    Assert.False(AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True))
-                End Using
-                Assert.Equal("A atualização não foi efetuada!", respostas.Textos.Last())
-                Assert.Equal(2, respostas.Textos.Count)
+        Using respostas As New Respostas(DialogResult.Yes)
+            Using Versao("../VALVIVEXInstalador.exe", "9.9.9.9", retornaMD5Arquivo(Instalador))
+                Assert.False(AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True))
             End Using
-            ' A file that does not match its MD5 is offered again, then given up.
-            Using respostas As New Respostas(DialogResult.Yes, DialogResult.Yes, DialogResult.No)
-                Using Versao("VALVIVEXInstalador.exe", "9.9.9.9", "00000000000000000000000000000000")
-                    Assert.False(AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True))
-                End Using
-                Assert.Equal(4, respostas.Textos.Count)
-                Assert.All(respostas.Textos.Skip(1).Take(2), Sub(t) Assert.StartsWith("A validação de integridade da atualização falhou.", t))
-                Assert.Equal("A atualização não foi efetuada!", respostas.Textos(3))
+            Assert.Equal(2, respostas.Textos.Count)
+            Assert.Equal("A atualização não foi efetuada!", respostas.Textos(1))
+        End Using
+        ' A file that does not match its MD5 is offered again, then given up.
+        Using respostas As New Respostas(DialogResult.Yes, DialogResult.Yes, DialogResult.No)
+            Using Versao("VALVIVEXInstalador.exe", "9.9.9.9", "00000000000000000000000000000000")
+                Assert.False(AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True))
             End Using
-        Finally
-            VelriVan.My.MyProject.Forms.MainForm = Nothing
-        End Try
+            Assert.Equal(4, respostas.Textos.Count)
+            Assert.All(respostas.Textos.Skip(1).Take(2), Sub(t) Assert.StartsWith("A validação de integridade da atualização falhou.", t))
+            Assert.Equal("A atualização não foi efetuada!", respostas.Textos(3))
+        End Using
     End Sub
 
     <Fact>
     Sub RotuloDaVersaoTentaDeNovoSoAposFalhaDeConexao()
         NovaPastaComum()
         CarregaCatalogoDoServidor()
-        Dim proxy = Net.WebRequest.DefaultWebProxy
-        Try
         Using principal As New MainForm, respostas As New Respostas
             Dim rotulo = principal.VersaoSoftwareLabelControl
-            ' Nothing listens on port 9: the start's check fails to connect.
-            Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
-            Try
-                principal.Show()
-            Finally
-                Net.WebRequest.DefaultWebProxy = proxy
-            End Try
+            SemConexao(AddressOf principal.Show)
             Assert.True(rotulo.Appearance.Options.UseImage)
             Assert.Empty(respostas.Textos)
             ' The retry reaches the server, whose version is the program's own.
             Clica(rotulo)
             Assert.False(rotulo.Appearance.Options.UseImage)
             Assert.Equal(Cursors.Default, rotulo.Cursor)
+            ' Up to date, the label no longer checks: no failure is reported.
             Dim mensagens = respostas.Textos.Count
-            ' Up to date, the label no longer checks.
-            Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
-            Try
-                Clica(rotulo)
-            Finally
-                Net.WebRequest.DefaultWebProxy = proxy
-            End Try
+            SemConexao(Sub() Clica(rotulo))
             Assert.Equal(mensagens, respostas.Textos.Count)
         End Using
-        Finally
-            ' The next test starts with no catalogue loaded, as the program does.
-            Catalogo.catalogoDataSet.Clear()
-        End Try
     End Sub
 End Class

@@ -1,6 +1,7 @@
 ' Job 9, removing a product: MainForm's Remover button, and for VALVIVEX Backup the check that it
 ' is closed (RemoverProdutoVerificacaoForm) and the silent uninstall (RemoverProdutoDesinstalacaoForm).
 Public Class RemoverProdutoTestes
+    Inherits TesteQueLimpa
 
     Friend Const UpgradeBackup = "{9F9ED023-EF94-460D-B684-1C6AECA3E448}"
     Friend Const Backup131 = "{475FCA18-B0F4-461E-AC14-12C9F341799F}"
@@ -23,22 +24,18 @@ Public Class RemoverProdutoTestes
         Dim argumentos = Path.Combine(scripts, "argumentos")
         Dim desinstalador = Script(scripts, "desinstalador", "echo ""$@"" > " & argumentos)
         Dim codigo = "{3D0C5B7E-5A41-4F0B-9C7A-2E6B1D4F8A91}"
-        Try
-            Using registro As New Registro, principal As New MainForm
-                registro.Escreve("SOFTWARE\VALVIVEX\VALVIVEX Avulso T3", "ProductCode", codigo, "Version", "2.1")
-                registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & codigo, "UninstallString", desinstalador & " /x" & codigo & " /quiet")
-                Dim linha = MostraComFoco(principal, codigo)
-                Assert.True(principal.RemoverProdutoSimpleButton.Enabled)
-                principal.RemoverProdutoSimpleButton.PerformClick()
-                ' Parts 0 and 1 of UninstallString only.
-                Assert.Equal("/x" & codigo, File.ReadAllText(argumentos).Trim())
-                ' The list was built again.
-                Assert.Equal(DataRowState.Detached, linha.RowState)
-                Assert.NotNull(CType(principal.ProdutosInstaladosGridControl.DataSource, DataTable).Rows.Find(codigo))
-            End Using
-        Finally
-            Catalogo.catalogoDataSet.Clear()
-        End Try
+        Using registro As New Registro, principal As New MainForm
+            registro.Escreve("SOFTWARE\VALVIVEX\VALVIVEX Avulso T3", "ProductCode", codigo, "Version", "2.1")
+            registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & codigo, "UninstallString", desinstalador & " /x" & codigo & " /quiet")
+            Dim linha = MostraComFoco(principal, codigo)
+            Assert.True(principal.RemoverProdutoSimpleButton.Enabled)
+            principal.RemoverProdutoSimpleButton.PerformClick()
+            ' Parts 0 and 1 of UninstallString only.
+            Assert.Equal("/x" & codigo, File.ReadAllText(argumentos).Trim())
+            ' The list was built again.
+            Assert.Equal(DataRowState.Detached, linha.RowState)
+            Assert.NotNull(CType(principal.ProdutosInstaladosGridControl.DataSource, DataTable).Rows.Find(codigo))
+        End Using
     End Sub
 
     <Fact>
@@ -48,39 +45,32 @@ Public Class RemoverProdutoTestes
         Dim scripts = PastaDeScripts()
         Dim argumentos = Path.Combine(scripts, "argumentos")
         Script(scripts, "MsiExec.exe", "echo ""$@"" > " & argumentos)
-        Dim backup As Process = Nothing
-        Try
-            Using registro As New Registro, chave As New ChaveDoUpgradeCode(UpgradeBackup), caminho As New NoPath(scripts), canal As New CanalDoBackup
-                registro.Produto(UpgradeBackup, Backup131, "InstallLocation", "/opt/backup", "UninstallString", "MsiExec.exe /X" & Backup131)
-                backup = IniciaComoBackup(StubBackup)
-                Dim principal = VelriVan.My.MyProject.Forms.MainForm
-                MostraComFoco(principal, Backup131)
-                Dim pediuFechar = False
-                Using respostas As New Respostas(DialogResult.Yes), condutor As New Timer With {.Interval = 100}
-                    ' Drives the check window that the handler opens as a dialog.
-                    AddHandler condutor.Tick, Sub()
-                                                  Dim verificacao = Application.OpenForms.OfType(Of RemoverProdutoVerificacaoForm).FirstOrDefault()
-                                                  If verificacao Is Nothing Then Return
-                                                  If Not pediuFechar AndAlso verificacao.VALVIVEXBackup_EmExecucaoPanelControl.Visible Then
-                                                      pediuFechar = True
-                                                      verificacao.VALVIVEXBackup_FinalizarSimpleButton.PerformClick()
-                                                  ElseIf pediuFechar AndAlso verificacao.NextSimpleButton.Enabled Then
-                                                      verificacao.NextSimpleButton.PerformClick()
-                                                  End If
-                                              End Sub
-                    condutor.Start()
-                    principal.RemoverProdutoSimpleButton.PerformClick()
-                    Assert.True(pediuFechar)
-                    Assert.True(backup.HasExited)
-                    Assert.Equal("/X" & Backup131 & " /qn", File.ReadAllText(argumentos).Trim())
-                    Assert.Equal({"Você deseja mesmo desinstalar o VALVIVEX Backup?", "O VALVIVEX Backup foi desinstalado com sucesso."}, respostas.Textos)
-                End Using
+        Using registro As New Registro, chave As New ChaveDoUpgradeCode(UpgradeBackup), caminho As New NoPath(scripts), canal As New CanalDoBackup
+            registro.Produto(UpgradeBackup, Backup131, "InstallLocation", "/opt/backup", "UninstallString", "MsiExec.exe /X" & Backup131)
+            Dim backup = IniciaComoBackup(StubBackup)
+            Dim principal = VelriVan.My.MyProject.Forms.MainForm
+            MostraComFoco(principal, Backup131)
+            Dim pediuFechar = False
+            Using respostas As New Respostas(DialogResult.Yes), condutor As New Timer With {.Interval = 100}
+                ' Drives the check window that the handler opens as a dialog.
+                AddHandler condutor.Tick, Sub()
+                                              Dim verificacao = Application.OpenForms.OfType(Of RemoverProdutoVerificacaoForm).FirstOrDefault()
+                                              If verificacao Is Nothing Then Return
+                                              If Not pediuFechar AndAlso verificacao.VALVIVEXBackup_EmExecucaoPanelControl.Visible Then
+                                                  pediuFechar = True
+                                                  verificacao.VALVIVEXBackup_FinalizarSimpleButton.PerformClick()
+                                              ElseIf pediuFechar AndAlso verificacao.NextSimpleButton.Enabled Then
+                                                  verificacao.NextSimpleButton.PerformClick()
+                                              End If
+                                          End Sub
+                condutor.Start()
+                principal.RemoverProdutoSimpleButton.PerformClick()
+                Assert.True(pediuFechar)
+                Assert.True(backup.HasExited)
+                Assert.Equal("/X" & Backup131 & " /qn", File.ReadAllText(argumentos).Trim())
+                Assert.Equal({"Você deseja mesmo desinstalar o VALVIVEX Backup?", "O VALVIVEX Backup foi desinstalado com sucesso."}, respostas.Textos)
             End Using
-        Finally
-            Encerra(backup)
-            VelriVan.My.MyProject.Forms.MainForm = Nothing
-            Catalogo.catalogoDataSet.Clear()
-        End Try
+        End Using
     End Sub
 
     <Fact>
