@@ -84,6 +84,9 @@ Public Class AtualizarProdutoAtualizacaoForm
     End Sub
 
     Private Sub session_SetupComplete()
+        ' Set before DialogResult and Close, so FormClosing lets the close through (setting
+        ' DialogResult on a modal form already starts closing it).
+        Complete = True
         ' An empty ErrorStatus means success. A failure passes the session's log file to the
         ' failure screen.
         If String.IsNullOrEmpty(session.ErrorStatus) Then
@@ -96,8 +99,6 @@ Public Class AtualizarProdutoAtualizacaoForm
             Me.DialogResult = System.Windows.Forms.DialogResult.Abort
         End If
 
-        ' Set before Close, so FormClosing lets the close through.
-        Complete = True
         Me.Close()
     End Sub
 
