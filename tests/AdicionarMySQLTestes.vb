@@ -1,6 +1,7 @@
 ' Job 7, adding MySQL Server: MySQL Installer as its requisite (the manifest from MySQL's server,
 ' its state from the registry), then MySQL Installer's console update and MySQL Installer.
 Public Class AdicionarMySQLTestes
+    Inherits TesteQueLimpa
 
     Const Installer = "{18B94B70-06F1-4AC0-B308-37280DB868C2}", InstallerProduto = "{5D0C3A51-7E2B-4F69-9A1D-2B7C8E4F6A10}"
 
@@ -17,7 +18,7 @@ Public Class AdicionarMySQLTestes
         Dim chamadas = pasta & "chamadas"
         Script(pastaMySQL & "MySQLInstallerConsole.exe", "echo ""console $*"" >> '" & chamadas & "'")
         Script(pastaMySQL & "MySQLInstaller.exe", "echo ""installer $*"" >> '" & chamadas & "'")
-        Using registro As New RegistroLimpo, requisitos As New RequisitosGerenciamentoMySQLForm
+        Using registro As New Registro, requisitos As New RequisitosGerenciamentoMySQLForm
             Try
                 registro.Produto(Installer, InstallerProduto, "DisplayVersion", "1.6.0.0")
                 requisitos.Show()
@@ -39,7 +40,6 @@ Public Class AdicionarMySQLTestes
                 Assert.Equal({"installer Community"}, File.ReadAllLines(chamadas))
                 Assert.Equal(DialogResult.Cancel, requisitos.DialogResult)
             Finally
-                FechaJanela()
                 If existia Then
                     File.Delete(pastaMySQL & "MySQLInstallerConsole.exe")
                     File.Delete(pastaMySQL & "MySQLInstaller.exe")
@@ -53,41 +53,26 @@ Public Class AdicionarMySQLTestes
     <Fact>
     Sub SemOInstallerPedeInstalarEOBaixaDoMySQLDeVersaoAntigaPedeAtualizar()
         Dim pasta = NovoInicio()
-        Using registro As New RegistroLimpo, requisitos As New RequisitosGerenciamentoMySQLForm
-            Try
-                requisitos.Show()
-                Dim lista = requisitos.RequisitosGridView
-                Esperar(Function() Not IsDBNull(If(lista.GetRowCellValue(0, "StatusAcoes"), DBNull.Value)) AndAlso Not requisitos.RequisitosBackgroundWorker.IsBusy)
-                Assert.Equal("Nenhuma", lista.GetRowCellValue(0, "VersaoInstalada"))
-                Assert.Same(requisitos.AcoesInstalarRepositoryItemButtonEdit, EditorDaCelula(lista, 0, requisitos.AcoesGridColumn))
-                Assert.False(requisitos.NextSimpleButton.Enabled)
-                ' Instalar: found by its SHA1 once downloaded from MySQL's server, then installed.
-                Dim instalou = False
-                Using condutor As New Condutor(
-                    Sub(f)
-                        BaixaEContinua(f)
-                        If TypeOf f Is RequisitosInstalacaoForm AndAlso Not instalou Then
-                            instalou = True
-                            registro.Produto(Installer, InstallerProduto, "DisplayVersion", "1.6.0.0")
-                        End If
-                    End Sub)
-                    ClicaCelula(lista, 0, requisitos.AcoesGridColumn)
-                End Using
-                Assert.True(instalou)
-                Assert.Equal("2C8506C9AA6DB995F3276596957A83BAA097966F", retornaSHA1Arquivo(pasta & "Downloads/mysql-installer-community-1.6.0.0.msi"))
-                Esperar(Function() requisitos.NextSimpleButton.Enabled)
-                Assert.Equal("1.6.0.0", lista.GetRowCellValue(0, "VersaoInstalada"))
-                ' An older MySQL Installer asks for Atualizar, and does not hold Continuar back.
-                registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & InstallerProduto, "DisplayVersion", "1.5.0.0")
-                Using antigo As New RequisitosGerenciamentoMySQLForm
-                    antigo.Show()
-                    Esperar(Function() antigo.NextSimpleButton.Enabled)
-                    Assert.Equal("1.5.0.0", antigo.RequisitosGridView.GetRowCellValue(0, "VersaoInstalada"))
-                    Assert.Same(antigo.AcoesAtualizarRepositoryItemButtonEdit, EditorDaCelula(antigo.RequisitosGridView, 0, antigo.AcoesGridColumn))
-                End Using
-            Finally
-                FechaJanela()
-            End Try
+        Using registro As New Registro, requisitos As New RequisitosGerenciamentoMySQLForm
+            requisitos.Show()
+            Dim lista = requisitos.RequisitosGridView
+            Esperar(Function() Not IsDBNull(If(lista.GetRowCellValue(0, "StatusAcoes"), DBNull.Value)) AndAlso Not requisitos.RequisitosBackgroundWorker.IsBusy)
+            Assert.Equal("Nenhuma", lista.GetRowCellValue(0, "VersaoInstalada"))
+            Assert.Same(requisitos.AcoesInstalarRepositoryItemButtonEdit, EditorDaCelula(lista, 0, requisitos.AcoesGridColumn))
+            Assert.False(requisitos.NextSimpleButton.Enabled)
+            ' Instalar: found by its SHA1 once downloaded from MySQL's server, then installed.
+            Assert.True(InstalaPrimeiroRequisito(lista, requisitos.AcoesGridColumn, Sub() registro.Produto(Installer, InstallerProduto, "DisplayVersion", "1.6.0.0")))
+            Assert.Equal("2C8506C9AA6DB995F3276596957A83BAA097966F", retornaSHA1Arquivo(pasta & "Downloads/mysql-installer-community-1.6.0.0.msi"))
+            Esperar(Function() requisitos.NextSimpleButton.Enabled)
+            Assert.Equal("1.6.0.0", lista.GetRowCellValue(0, "VersaoInstalada"))
+            ' An older MySQL Installer asks for Atualizar, and does not hold Continuar back.
+            registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & InstallerProduto, "DisplayVersion", "1.5.0.0")
+            Using antigo As New RequisitosGerenciamentoMySQLForm
+                antigo.Show()
+                Esperar(Function() antigo.NextSimpleButton.Enabled)
+                Assert.Equal("1.5.0.0", antigo.RequisitosGridView.GetRowCellValue(0, "VersaoInstalada"))
+                Assert.Same(antigo.AcoesAtualizarRepositoryItemButtonEdit, EditorDaCelula(antigo.RequisitosGridView, 0, antigo.AcoesGridColumn))
+            End Using
         End Using
     End Sub
 End Class

@@ -1,6 +1,7 @@
 ' Job 5, adding a product: the wizard's steps as MainForm's Adicionar chains them, and the rules
 ' they rest on.
 Public Class AdicionarProdutoTestes
+    Inherits TesteQueLimpa
 
     Const Exemplo = "{85E0A69D-A3AC-4E79-853F-E62954F8EE00}", ExemploProduto = "{8C55B3CF-0CB7-43D2-B5AB-E9BFBAF4892C}"
     Const Requisito = "{68D6E1D2-1EE9-467C-87A3-AFCD65FBFE29}", RequisitoProduto = "{61BE27C7-B22E-4529-96E9-7E6D53CAA6B1}"
@@ -9,7 +10,7 @@ Public Class AdicionarProdutoTestes
     Sub AdicionaOExemploInstalandoSeuRequisitoEBaixandoOInstalador()
         Dim pasta = NovoInicio()
         Dim formas As New List(Of Form)
-        Using registro As New RegistroLimpo
+        Using registro As New Registro
             Try
                 ' Catalogue: the user checks VALVIVEX Exemplo and goes on.
                 Dim escolha As New AdicionarProdutoPrincipalForm(ProdutosInstalados())
@@ -31,19 +32,7 @@ Public Class AdicionarProdutoTestes
                 Assert.Equal("Nenhuma", lista.GetRowCellValue(0, "VersaoInstalada"))
                 Assert.Same(requisitos.AcoesInstalarRepositoryItemButtonEdit, EditorDaCelula(lista, 0, requisitos.AcoesGridColumn))
                 Assert.False(requisitos.NextSimpleButton.Enabled)
-                Dim viuInstalacao = False
-                Using condutor As New Condutor(
-                    Sub(f)
-                        BaixaEContinua(f)
-                        ' What the requisite's installer leaves in the registry.
-                        If TypeOf f Is RequisitosInstalacaoForm AndAlso Not viuInstalacao Then
-                            viuInstalacao = True
-                            registro.Produto(Requisito, RequisitoProduto, "DisplayVersion", "2.0.0")
-                        End If
-                    End Sub)
-                    ClicaCelula(lista, 0, requisitos.AcoesGridColumn)
-                End Using
-                Assert.True(viuInstalacao)
+                Assert.True(InstalaPrimeiroRequisito(lista, requisitos.AcoesGridColumn, Sub() registro.Produto(Requisito, RequisitoProduto, "DisplayVersion", "2.0.0")))
                 Assert.True(File.Exists(pasta & "Downloads/VALVIVEXRequisitoExemplo.msi"))
                 Esperar(Function() requisitos.NextSimpleButton.Enabled)
                 Assert.Equal("2.0.0", lista.GetRowCellValue(0, "VersaoInstalada"))
@@ -53,10 +42,7 @@ Public Class AdicionarProdutoTestes
                 ' Finding the installer: not on this computer, so it is downloaded.
                 Dim busca = Janela.AdicionarProdutos_EncontrarForm
                 formas.Add(busca)
-                busca.Show()
-                Esperar(Function() busca.InstaladorLocalRadioButton.Text.StartsWith("Não foi possível"))
-                busca.FazerDownloadRadioButton.PerformClick()
-                busca.NextSimpleButton.PerformClick()
+                EscolheODownload(busca)
                 Esperar(Function() busca.NextSimpleButton.Enabled)
                 Assert.StartsWith("O download foi concluído!", busca.LabelControl1.Text)
                 Assert.Equal(100, CInt(busca.DownloadProgressBarControl.EditValue))
@@ -77,7 +63,6 @@ Public Class AdicionarProdutoTestes
                 Assert.Contains("Install " & pasta & "Downloads\VALVIVEXExemplo.msi CUSTOM_UI=true", log)
             Finally
                 formas.ForEach(Sub(f) f.Dispose())
-                FechaJanela()
             End Try
         End Using
     End Sub
@@ -89,28 +74,24 @@ Public Class AdicionarProdutoTestes
         Produto("VALVIVEX Instalador")("NaoAdicionavel") = False
         Produto("MySQL Server 5.7")("NaoAdicionavel") = True
         UltimaVersao(Produto("VALVIVEX Esquemas XSD"))("MD5") = DBNull.Value
-        Using registro As New RegistroLimpo
+        Using registro As New Registro
             registro.Produto(Exemplo, ExemploProduto, "DisplayVersion", "1.0.0")
             Using escolha As New AdicionarProdutoPrincipalForm(ProdutosInstalados())
-                Try
-                    escolha.Show()
-                    Dim grade = escolha.CatalogoProdutosGridView, selecao = escolha.SelecaoGridColumn
-                    Assert.Equal({"VALVIVEX Exemplo", "VALVIVEX Backup", "VALVIVEX Esquemas XSD", Nothing}, Enumerable.Range(0, 4).Select(Function(h) grade.GetRowCellValue(h, "Nome")))
-                    ClicaCelula(grade, 0, selecao)
-                    Assert.NotEqual(True, grade.GetRowCellValue(0, "Selecao"))
-                    Assert.False(escolha.NextSimpleButton.Enabled)
-                    ClicaCelula(grade, 2, selecao)
-                    Assert.Equal("Não será possível instalar este produto. Contate a administração!", escolha.LabelControl2.Text)
-                    Assert.False(escolha.NextSimpleButton.Enabled)
-                    ' Checking another product unchecks the first; unchecking it leaves nothing to go on with.
-                    ClicaCelula(grade, 1, selecao)
-                    Assert.True(escolha.NextSimpleButton.Enabled)
-                    Assert.Equal({False, True, False}, Enumerable.Range(0, 3).Select(Function(h) grade.GetRowCellValue(h, "Selecao").Equals(True)))
-                    ClicaCelula(grade, 1, selecao)
-                    Assert.False(escolha.NextSimpleButton.Enabled)
-                Finally
-                    FechaJanela()
-                End Try
+                escolha.Show()
+                Dim grade = escolha.CatalogoProdutosGridView, selecao = escolha.SelecaoGridColumn
+                Assert.Equal({"VALVIVEX Exemplo", "VALVIVEX Backup", "VALVIVEX Esquemas XSD", Nothing}, Enumerable.Range(0, 4).Select(Function(h) grade.GetRowCellValue(h, "Nome")))
+                ClicaCelula(grade, 0, selecao)
+                Assert.NotEqual(True, grade.GetRowCellValue(0, "Selecao"))
+                Assert.False(escolha.NextSimpleButton.Enabled)
+                ClicaCelula(grade, 2, selecao)
+                Assert.Equal("Não será possível instalar este produto. Contate a administração!", escolha.LabelControl2.Text)
+                Assert.False(escolha.NextSimpleButton.Enabled)
+                ' Checking another product unchecks the first; unchecking it leaves nothing to go on with.
+                ClicaCelula(grade, 1, selecao)
+                Assert.True(escolha.NextSimpleButton.Enabled)
+                Assert.Equal({False, True, False}, Enumerable.Range(0, 3).Select(Function(h) grade.GetRowCellValue(h, "Selecao").Equals(True)))
+                ClicaCelula(grade, 1, selecao)
+                Assert.False(escolha.NextSimpleButton.Enabled)
             End Using
         End Using
     End Sub
@@ -119,31 +100,26 @@ Public Class AdicionarProdutoTestes
     Sub RequisitoDeOutraVersaoPedeAtualizarEDetemSoQuandoForcadoSemRequisitoSegueDireto()
         NovoInicio()
         Dim exemplo = Produto("VALVIVEX Exemplo"), ligacao = Catalogo.catalogoDataSet.Tables("RequisitosProdutos").Rows(0)
-        Using registro As New RegistroLimpo
+        Using registro As New Registro
             registro.Produto(Requisito, "{0A4E2C6B-3F1D-4B8A-9C57-E1D2F3A4B5C6}", "DisplayVersion", "1.5.0")
-            Try
-                For Each forcada In {False, True}
-                    ligacao("ForcaVersao") = forcada
-                    Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, exemplo, UltimaVersao(exemplo))
-                        requisitos.Show()
-                        Dim lista = requisitos.RequisitosGridView
-                        Esperar(Function() Not IsDBNull(If(lista.GetRowCellValue(0, "StatusAcoes"), DBNull.Value)) AndAlso Not requisitos.RequisitosBackgroundWorker.IsBusy)
-                        Assert.Equal("1.5.0", lista.GetRowCellValue(0, "VersaoInstalada"))
-                        Assert.Same(requisitos.AcoesAtualizarRepositoryItemButtonEdit, EditorDaCelula(lista, 0, requisitos.AcoesGridColumn))
-                        Assert.Equal(Not forcada, requisitos.NextSimpleButton.Enabled)
-                    End Using
-                Next
-                ' A product without requisites goes straight on to finding its installer.
-                Dim backup = Produto("VALVIVEX Backup")
-                Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, backup, UltimaVersao(backup))
+            For Each forcada In {False, True}
+                ligacao("ForcaVersao") = forcada
+                Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, exemplo, UltimaVersao(exemplo))
                     requisitos.Show()
-                    Esperar(Function() Janela.AdicionarProdutos_EncontrarForm IsNot Nothing)
-                    Assert.Equal(DialogResult.OK, requisitos.DialogResult)
+                    Dim lista = requisitos.RequisitosGridView
+                    Esperar(Function() Not IsDBNull(If(lista.GetRowCellValue(0, "StatusAcoes"), DBNull.Value)) AndAlso Not requisitos.RequisitosBackgroundWorker.IsBusy)
+                    Assert.Equal("1.5.0", lista.GetRowCellValue(0, "VersaoInstalada"))
+                    Assert.Same(requisitos.AcoesAtualizarRepositoryItemButtonEdit, EditorDaCelula(lista, 0, requisitos.AcoesGridColumn))
+                    Assert.Equal(Not forcada, requisitos.NextSimpleButton.Enabled)
                 End Using
-            Finally
-                ligacao("ForcaVersao") = False
-                FechaJanela()
-            End Try
+            Next
+            ' A product without requisites goes straight on to finding its installer.
+            Dim backup = Produto("VALVIVEX Backup")
+            Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, backup, UltimaVersao(backup))
+                requisitos.Show()
+                Esperar(Function() Janela.AdicionarProdutos_EncontrarForm IsNot Nothing)
+                Assert.Equal(DialogResult.OK, requisitos.DialogResult)
+            End Using
         End Using
     End Sub
 
@@ -156,10 +132,7 @@ Public Class AdicionarProdutoTestes
         Dim noServidor = Path.Combine(PastaServidor, "Instalador", "Instaladores", "VALVIVEX Exemplo", "1.0.0", versao("ArquivoInstalador"))
         Using busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
             Try
-                busca.Show()
-                Esperar(Function() busca.InstaladorLocalRadioButton.Text.StartsWith("Não foi possível"))
-                busca.FazerDownloadRadioButton.PerformClick()
-                busca.NextSimpleButton.PerformClick()
+                EscolheODownload(busca)
                 Esperar(Function() busca.NextSimpleButton.Enabled)
                 Assert.StartsWith("O download falhou!", busca.LabelControl1.Text)
                 ' The server has it now: Continuar downloads it again.
@@ -173,7 +146,6 @@ Public Class AdicionarProdutoTestes
                 Assert.NotNull(Janela.AdicionarProdutos_VerificarForm)
             Finally
                 File.Delete(noServidor)
-                FechaJanela()
             End Try
         End Using
     End Sub
@@ -187,56 +159,37 @@ Public Class AdicionarProdutoTestes
             Directory.CreateDirectory(Path.GetDirectoryName(arquivo))
             File.WriteAllText(arquivo, "outro")
         Next
-        Try
-            Using respostas As New Respostas, busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
-                busca.Show()
-                Esperar(Function() busca.InstaladorLocalRadioButton.Text.StartsWith("Não foi possível"))
-                busca.FazerDownloadRadioButton.PerformClick()
-                busca.NextSimpleButton.PerformClick()
-                Assert.StartsWith("Foi encontrado um arquivo na pasta de download", respostas.Textos.Single())
-                Esperar(Function() busca.NextSimpleButton.Enabled)
-                Assert.Equal(versao("MD5"), retornaMD5Arquivo(baixado))
-            End Using
-            File.Copy(baixado, local, True)
-            Using busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
-                busca.Show()
-                Esperar(Function() busca.InstaladorLocalRadioButton.Checked)
-                Assert.StartsWith(pasta & "Instaladores", busca.InstaladorLocalRadioButton.Tag)
-                busca.NextSimpleButton.PerformClick()
-                Assert.NotNull(Janela.AdicionarProdutos_VerificarForm)
-            End Using
-        Finally
-            FechaJanela()
-        End Try
+        Using respostas As New Respostas, busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
+            EscolheODownload(busca)
+            Assert.StartsWith("Foi encontrado um arquivo na pasta de download", respostas.Textos.Single())
+            Esperar(Function() busca.NextSimpleButton.Enabled)
+            Assert.Equal(versao("MD5"), retornaMD5Arquivo(baixado))
+        End Using
+        File.Copy(baixado, local, True)
+        Using busca As New AdicionarProdutoEncontrarInstaladorForm(exemplo, versao)
+            busca.Show()
+            Esperar(Function() busca.InstaladorLocalRadioButton.Checked)
+            Assert.StartsWith(pasta & "Instaladores", busca.InstaladorLocalRadioButton.Tag)
+            busca.NextSimpleButton.PerformClick()
+            Assert.NotNull(Janela.AdicionarProdutos_VerificarForm)
+        End Using
     End Sub
 
     <Fact>
     Sub VerificacaoPedeParaFecharOBackupEmExecucao()
-        Dim pasta = NovoInicio()
+        NovoInicio()
         Dim backup = Produto("VALVIVEX Backup")
-        Dim stubs = Path.GetDirectoryName(GetType(AdicionarProdutoTestes).Assembly.Location)
-        Do Until File.Exists(Path.Combine(stubs, "stubs", "VALVIVEXBackup"))
-            stubs = Path.GetDirectoryName(stubs)
-        Loop
-        ' The stand-in runs through "/usr/bin/env bash", so its process is named bash: it is run here
-        ' by a copy of bash named VALVIVEXBackup, the name the check looks for.
-        Dim bash = Executavel(pasta & "VALVIVEXBackup", File.ReadAllBytes("/bin/bash"))
-        Dim processo = Process.Start(bash, """" & Path.Combine(stubs, "stubs", "VALVIVEXBackup") & """")
+        Dim processo = IniciaBackup()
         Using respostas As New Respostas, verificacao As New AdicionarProdutoVerificacaoForm(backup, UltimaVersao(backup), "VALVIVEXBackup-4.0.131.msi")
-            Try
-                verificacao.Show()
-                Esperar(Function() verificacao.InfoLabelControl.Text = "Há algo que precisa de sua atenção antes da instalação!")
-                Assert.False(verificacao.NextSimpleButton.Enabled)
-                verificacao.VALVIVEXBackup_FinalizarSimpleButton.PerformClick()
-                Esperar(Function() verificacao.NextSimpleButton.Enabled)
-                Assert.True(processo.HasExited)
-                Assert.Null(Janela.AdicionarProdutos_InstalarForm)
-                verificacao.NextSimpleButton.PerformClick()
-                Assert.NotNull(Janela.AdicionarProdutos_InstalarForm)
-            Finally
-                If Not processo.HasExited Then processo.Kill()
-                FechaJanela()
-            End Try
+            verificacao.Show()
+            Esperar(Function() verificacao.InfoLabelControl.Text = "Há algo que precisa de sua atenção antes da instalação!")
+            Assert.False(verificacao.NextSimpleButton.Enabled)
+            verificacao.VALVIVEXBackup_FinalizarSimpleButton.PerformClick()
+            Esperar(Function() verificacao.NextSimpleButton.Enabled)
+            Assert.True(processo.HasExited)
+            Assert.Null(Janela.AdicionarProdutos_InstalarForm)
+            verificacao.NextSimpleButton.PerformClick()
+            Assert.NotNull(Janela.AdicionarProdutos_InstalarForm)
         End Using
     End Sub
 
@@ -261,15 +214,28 @@ Public Class AdicionarProdutoTestes
             End Using
         Finally
             File.Delete(log)
-            FechaJanela()
         End Try
+    End Sub
+
+    ''' <summary>The main window's table of installed products, as its Adicionar button hands it on.</summary>
+    Private Shared Function ProdutosInstalados() As DataTable
+        Janela.CarregaProdutosInstalados()
+        Return GetType(MainForm).GetField("produtosInstaladosDataTable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela)
+    End Function
+
+    ''' <summary>Shows a find-installer form that found nothing on this computer, and chooses the download.</summary>
+    Private Shared Sub EscolheODownload(busca As AdicionarProdutoEncontrarInstaladorForm)
+        busca.Show()
+        Esperar(Function() busca.InstaladorLocalRadioButton.Text.StartsWith("Não foi possível"))
+        busca.FazerDownloadRadioButton.PerformClick()
+        busca.NextSimpleButton.PerformClick()
     End Sub
 
     ''' <summary>
     ''' Installs VALVIVEX Exemplo from the file given, as the pre-install check hands it on, with a
     ''' fresh main window to take the result form.
     ''' </summary>
-    Private Function Instala(arquivo As String) As DialogResult
+    Private Shared Function Instala(arquivo As String) As DialogResult
         VelriVan.My.MyProject.Forms.MainForm = Nothing
         Dim exemplo = Produto("VALVIVEX Exemplo")
         Using instalacao As New AdicionarProdutoInstalacaoForm(exemplo, UltimaVersao(exemplo), arquivo)

@@ -7,12 +7,12 @@ Public Class AtualizarProdutoTestes
 
     <Fact>
     Sub Backup130EBaixadoSoPodeSerForcadoEEAtualizado()
-        Dim pasta = NovaPastaComum()
-        CarregaCatalogoDoServidor()
-        Using registro As New Registro, chave As New ChaveDoUpgradeCode(RemoverProdutoTestes.UpgradeBackup)
+        Dim pasta = NovoInicio()
+        Using registro As New Registro
             registro.Produto(RemoverProdutoTestes.UpgradeBackup, Backup130, "InstallLocation", "/opt/backup", "UninstallString", "MsiExec.exe /X" & Backup130)
-            Dim principal = VelriVan.My.MyProject.Forms.MainForm
-            Dim linha = RemoverProdutoTestes.MostraComFoco(principal, Backup130)
+            Dim principal = Janela
+            principal.Show()
+            Dim linha = FocaProdutoInstalado(principal, Backup130)
             Assert.True(CBool(linha("Atualizavel")))
             Assert.True(principal.AtualizarProdutoSimpleButton.Enabled)
 
@@ -39,36 +39,24 @@ Public Class AtualizarProdutoTestes
             encontrar.NextSimpleButton.PerformClick()
 
             ' A running 4.0.130 cannot be asked to close: only forcing is offered.
-            IniciaComoBackup(RemoverProdutoTestes.StubBackup)
+            IniciaBackup()
             Dim verificar = principal.AtualizarProdutos_VerificarForm
             verificar.Show()
             Esperar(Function() verificar.VALVIVEXBackup_EmExecucaoPanelControl.Visible)
             Assert.False(verificar.VALVIVEXBackup_FinalizarSimpleButton.Visible)
             verificar.VALVIVEXBackup_ForcaDesinstalacaoSimpleButton.PerformClick()
 
-            Dim atualizar = principal.AtualizarProdutos_AtualizarForm
-            atualizar.Show()
-            Esperar(Function() atualizar.DialogResult <> DialogResult.None)
-            Assert.Equal(DialogResult.OK, atualizar.DialogResult)
+            Assert.Equal(DialogResult.OK, Atualiza())
             Assert.NotNull(principal.AtualizarProdutos_AtualizouSucessoForm)
             Assert.Null(principal.AtualizarProdutos_AtualizouFalhaForm)
         End Using
     End Sub
 
-    ''' <summary>The rows the check and update windows take: the installed product and its newest version.</summary>
-    Private Shared Function Linhas(versaoInstalada As String) As DataRow()
-        CarregaCatalogoDoServidor()
-        Dim instalado As New DataTable
-        instalado.Columns.Add("Nome") : instalado.Columns.Add("Versao")
-        Return {instalado.Rows.Add("VALVIVEX Backup", versaoInstalada), Catalogo.catalogoDataSet.Tables("VersoesProdutos").Rows.Find({RemoverProdutoTestes.UpgradeBackup, RemoverProdutoTestes.Backup131})}
-    End Function
-
     <Fact>
     Sub BackupQueNaoFechaEmDezSegundosEAvisado()
         NovaPastaComum()
-        Dim scripts = PastaDeScripts()
         Using canal As New CanalDoBackup, respostas As New Respostas
-            Dim backup = IniciaComoBackup(Script(scripts, "surdo", "while :; do sleep 0.2; done"))
+            Dim backup = IniciaBackupQueNaoOuve()
             Dim rows = Linhas("4.0.131")
             Using verificar As New AtualizarProdutoVerificacaoForm(rows(0), rows(1), "/tmp/nao-usado.msi")
                 verificar.Show()
@@ -87,17 +75,39 @@ Public Class AtualizarProdutoTestes
     Sub PacoteSumidoAntesDaAtualizacaoLevaAFalha()
         NovaPastaComum()
         Dim rows = Linhas("4.0.130")
-        Dim principal = VelriVan.My.MyProject.Forms.MainForm
         ' Backup is not running: the check passes on by itself.
         Using verificar As New AtualizarProdutoVerificacaoForm(rows(0), rows(1), Path.Combine(Geral.pastaComum, "Downloads", "VALVIVEXBackup-4.0.131.msi"))
             verificar.Show()
             Esperar(Function() verificar.DialogResult = DialogResult.OK)
         End Using
-        Dim atualizar = principal.AtualizarProdutos_AtualizarForm
+        Assert.Equal(DialogResult.Abort, Atualiza())
+        Assert.NotNull(Janela.AtualizarProdutos_AtualizouFalhaForm)
+        Assert.Null(Janela.AtualizarProdutos_AtualizouSucessoForm)
+    End Sub
+
+    ''' <summary>The rows the check and update windows take: the installed product and its newest version.</summary>
+    Private Shared Function Linhas(versaoInstalada As String) As DataRow()
+        CarregaCatalogoDoServidor()
+        Dim instalado As New DataTable
+        instalado.Columns.Add("Nome") : instalado.Columns.Add("Versao")
+        Return {instalado.Rows.Add("VALVIVEX Backup", versaoInstalada), Catalogo.catalogoDataSet.Tables("VersoesProdutos").Rows.Find({RemoverProdutoTestes.UpgradeBackup, RemoverProdutoTestes.Backup131})}
+    End Function
+
+    ''' <summary>
+    ''' A VALVIVEX Backup that does not listen to its channel: a copy of bash named VALVIVEXBackup
+    ''' (File.Copy keeps its mode) running a loop of sleeps.
+    ''' </summary>
+    Private Shared Function IniciaBackupQueNaoOuve() As Process
+        Dim copia = Geral.pastaComum & "VALVIVEXBackup"
+        File.Copy("/bin/bash", copia)
+        Return IniciaComoBackup(copia, Script(Geral.pastaComum & "surdo", "while :; do sleep 0.2; done"))
+    End Function
+
+    ''' <summary>Runs the update window the check handed on to, until it ends; its result.</summary>
+    Private Shared Function Atualiza() As DialogResult
+        Dim atualizar = Janela.AtualizarProdutos_AtualizarForm
         atualizar.Show()
         Esperar(Function() atualizar.DialogResult <> DialogResult.None)
-        Assert.Equal(DialogResult.Abort, atualizar.DialogResult)
-        Assert.NotNull(principal.AtualizarProdutos_AtualizouFalhaForm)
-        Assert.Null(principal.AtualizarProdutos_AtualizouSucessoForm)
-    End Sub
+        Return atualizar.DialogResult
+    End Function
 End Class

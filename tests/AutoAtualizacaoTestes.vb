@@ -21,27 +21,65 @@ Public Class AutoAtualizacaoTestes
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The server stand-in serves other text in one of its files (the folder is shared) until the
+    ''' program opens its next window, that is right after its request; then, or on Dispose at the
+    ''' latest, the original is put back. Both swaps are renames, so a reader never sees half a file.
+    ''' </summary>
+    Private Class ArquivoDoServidor
+        Implements IDisposable
+        Private ReadOnly caminho As String
+        Private original As Byte()
+        Private ReadOnly janelas As Integer = Application.OpenForms.Count
+        Private WithEvents relogio As New System.Windows.Forms.Timer With {.Interval = 20}
+
+        Sub New(relativo As String, conteudo As String)
+            caminho = Path.Combine(PastaServidor, relativo)
+            original = File.ReadAllBytes(caminho)
+            Troca(Text.Encoding.UTF8.GetBytes(conteudo))
+            relogio.Start()
+        End Sub
+
+        Private Sub Troca(bytes As Byte())
+            Dim novo = caminho & ".t3-" & Guid.NewGuid().ToString("N")
+            File.WriteAllBytes(novo, bytes)
+            File.Replace(novo, caminho, Nothing)
+        End Sub
+
+        Private Sub relogio_Tick(sender As Object, e As EventArgs) Handles relogio.Tick
+            If Application.OpenForms.Count > janelas Then Restaura()
+        End Sub
+
+        Private Sub Restaura()
+            relogio.Stop()
+            If original IsNot Nothing Then Troca(original) : original = Nothing
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Restaura()
+            relogio.Dispose()
+        End Sub
+    End Class
+
     <Fact>
     Sub OutraVersaoNoServidorPerguntaBaixaConfereAbreEPedeSaida()
         Dim pasta = NovaPastaComum()
         ' Mono's shell cannot hand a file to xdg-open here (it fails with "Access denied"), so the
         ' file is made executable ahead: the download keeps the mode and the shell runs it.
-        Dim baixado = Path.Combine(pasta, "VALVIVEXInstalador.exe")
-        Script(pasta, "VALVIVEXInstalador.exe", "")
+        Dim baixado = Script(Path.Combine(pasta, "VALVIVEXInstalador.exe"), "")
         Dim md5 = retornaMD5Arquivo(Instalador)
         Dim info As String = Nothing
-        Dim falha, jaAtualizado, pediuSaida As Boolean
-        Using janela As New Form, respostas As New Respostas(DialogResult.Yes), observador As New Timer With {.Interval = 20}
+        Dim falha, jaAtualizado, pediuSaida, observado As Boolean
+        ' Reads the download window's text as it closes (its progress bar is not read: the last
+        ' progress report may come after the download's end).
+        Using janela As New Form, respostas As New Respostas(DialogResult.Yes), observador As New Condutor(
+            Sub(f)
+                Dim baixando = TryCast(f, BaixandoAutoAtualizacao)
+                If baixando Is Nothing OrElse observado Then Return
+                observado = True
+                AddHandler baixando.FormClosed, Sub() info = baixando.InfoLabelControl.Text
+            End Sub, 20)
             janela.Show()
-            ' Reads the download window's text as it closes (its progress bar is not read: the
-            ' last progress report may come after the download's end).
-            AddHandler observador.Tick, Sub()
-                                            Dim baixando = Application.OpenForms.OfType(Of BaixandoAutoAtualizacao).FirstOrDefault()
-                                            If baixando Is Nothing Then Return
-                                            observador.Stop()
-                                            AddHandler baixando.FormClosed, Sub() info = baixando.InfoLabelControl.Text
-                                        End Sub
-            observador.Start()
             Using Versao("VALVIVEXInstalador.exe", "9.9.9.9", md5)
                 Try
                     pediuSaida = AutoAtualizacao.AtualizaVelriVan(falha, jaAtualizado, True)

@@ -28,11 +28,6 @@ Public Class ProdutosInstaladosTestes
         Return CType(principal.ProdutosInstaladosGridControl.DataSource, DataTable).Rows.Find(productCode)
     End Function
 
-    Private Sub Foca(principal As MainForm, productCode As String)
-        Dim grade = principal.ProdutosInstaladosGridView
-        grade.FocusedRowHandle = Enumerable.Range(0, CType(principal.ProdutosInstaladosGridControl.DataSource, DataTable).Rows.Count).First(Function(h) grade.GetRowCellValue(h, "ProductCode") = productCode)
-    End Sub
-
     <Fact>
     Sub SelecionarProdutoMostraSeusDetalhesEHabilitaOsBotoes()
         Using registro As New Registro
@@ -41,10 +36,10 @@ Public Class ProdutosInstaladosTestes
             registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UpgradeCodes\" & Geral.RegistryHelper.ConvertToRegistryFormat(Guid.Parse(ESQUEMAS)), Geral.RegistryHelper.ConvertToRegistryFormat(Guid.Parse(ESQUEMAS_FORA)), "")
             registro.Produto(MYSQL, MYSQL_8_0_1, "InstallLocation", "/opt/mysql", "InstallDate", "20250102", "UninstallString", "/opt/mysql/remove x")
             Using principal = AbreMainForm()
-                Foca(principal, ESQUEMAS_FORA)
+                FocaProdutoInstalado(principal, ESQUEMAS_FORA)
                 Assert.True(principal.InfosNaoEncontradasPanel.Visible)
 
-                Foca(principal, ESQUEMAS_0_9_0)
+                FocaProdutoInstalado(principal, ESQUEMAS_0_9_0)
                 Assert.False(principal.InfosNaoEncontradasPanel.Visible)
                 Assert.Equal("/opt/esquemas", principal.DirInstalacaoLabel.Text)
                 Assert.Equal("10/01/2026", principal.DataInstalacaoLabel.Text)
@@ -53,7 +48,7 @@ Public Class ProdutosInstaladosTestes
                 Assert.True(principal.AtualizarProdutoSimpleButton.Enabled)
                 Assert.False(principal.ModificarSimpleButton.Enabled)
 
-                Foca(principal, MYSQL_8_0_1)
+                FocaProdutoInstalado(principal, MYSQL_8_0_1)
                 Assert.Equal("/opt/mysql", principal.DirInstalacaoLabel.Text)
                 Assert.Equal("02/01/2025", principal.DataInstalacaoLabel.Text)
                 Assert.True(principal.ModificarSimpleButton.Enabled)

@@ -1,6 +1,4 @@
 ' Job 10: double-clicking the logo opens the vendor's site in the default browser.
-Imports System.Reflection
-
 Public Class SiteFornecedorTestes
 
     ' Mono (6.8 here) shell-executes a URL by first looking for it as a program on PATH: the
@@ -11,19 +9,11 @@ Public Class SiteFornecedorTestes
     Sub DuploCliqueNoLogoAbreOSiteDoFornecedor()
         Dim pasta = NovaPastaComum()
         Dim saida = pasta & "navegador.txt"
-        Directory.CreateDirectory(pasta & "bin/http:")
-        File.WriteAllText(pasta & "bin/http:/www.fornecedor.example", $"#!/bin/sh{vbLf}echo ""$0"" > ""{saida}""{vbLf}")
-        Process.Start("chmod", $"+x ""{pasta}bin/http:/www.fornecedor.example""").WaitForExit()
-        Dim caminho = Environment.GetEnvironmentVariable("PATH")
-        Try
-            Environment.SetEnvironmentVariable("PATH", pasta & "bin:" & caminho)
-            Using principal As New MainForm
-                GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(principal.LogoPictureEdit, {EventArgs.Empty})
-                Esperar(Function() File.Exists(saida) AndAlso File.ReadAllText(saida).Trim() <> "", 10)
-            End Using
-        Finally
-            Environment.SetEnvironmentVariable("PATH", caminho)
-        End Try
+        Script(pasta & "bin/http:/www.fornecedor.example", $"echo ""$0"" > ""{saida}""")
+        Using caminho As New NoPath(pasta & "bin"), principal As New MainForm
+            Clica(principal.LogoPictureEdit, "OnDoubleClick")
+            Esperar(Function() File.Exists(saida) AndAlso File.ReadAllText(saida).Trim() <> "", 10)
+        End Using
         Assert.EndsWith("/http://www.fornecedor.example", File.ReadAllText(saida).Trim())
     End Sub
 End Class
