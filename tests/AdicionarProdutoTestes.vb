@@ -80,6 +80,13 @@ Public Class AdicionarProdutoTestes
                 escolha.Show()
                 Dim grade = escolha.CatalogoProdutosGridView, selecao = escolha.SelecaoGridColumn
                 Assert.Equal({"VALVIVEX Exemplo", "VALVIVEX Backup", "VALVIVEX Esquemas XSD", Nothing}, Enumerable.Range(0, 4).Select(Function(h) grade.GetRowCellValue(h, "Nome")))
+                ' The installed product is drawn greyed, the others are not.
+                Dim cores As New Dictionary(Of Integer, System.Drawing.Color)
+                AddHandler grade.CustomDrawCell, Sub(s, e) cores(e.RowHandle) = e.Appearance.ForeColor
+                escolha.Refresh()
+                Esperar(Function() cores.ContainsKey(1), 5)
+                Assert.Equal(System.Drawing.Color.Gray, cores(0))
+                Assert.NotEqual(System.Drawing.Color.Gray, cores(1))
                 ClicaCelula(grade, 0, selecao)
                 Assert.NotEqual(True, grade.GetRowCellValue(0, "Selecao"))
                 Assert.False(escolha.NextSimpleButton.Enabled)
