@@ -104,10 +104,8 @@ Public Class AtualizarProdutoTestes
     End Function
 
     ''' <summary>Runs the update window the check handed on to, until it ends; its result.</summary>
+    ''' <summary>The update window, shown as MainForm shows it: its result picks the next screen.</summary>
     Private Shared Function Atualiza() As DialogResult
-        Dim atualizar = Janela.AtualizarProdutos_AtualizarForm
-        atualizar.Show()
-        Esperar(Function() atualizar.DialogResult <> DialogResult.None)
-        Return atualizar.DialogResult
+        Return Janela.AtualizarProdutos_AtualizarForm.ShowDialog(Janela)
     End Function
 End Class
