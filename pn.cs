@@ -1,2 +1,0 @@
-using System; using System.Diagnostics;
-class P { static void Main() { Console.WriteLine(Process.GetProcessesByName("VALVIVEXBackup").Length); } }
