@@ -159,7 +159,7 @@ Module Catalogo
     webClient.CachePolicy = New RequestCachePolicy(RequestCacheLevel.NoCacheNoStore)
 
     Try
-      VersaoControleCatalogo = DateTime.ParseExact(webClient.DownloadString("http://atualizacoes.example/Instalador/controle"), "yyyy-MM-dd HH:mm:ss", Nothing)
+      VersaoControleCatalogo = DateTime.ParseExact(webClient.DownloadString("https://atualizacoes.example/Instalador/controle"), "yyyy-MM-dd HH:mm:ss", Nothing)
     Catch ex As Exception
       JaAtualizado = False
       Return False
@@ -171,7 +171,7 @@ Module Catalogo
         Return False
       End If
 
-      webClient.DownloadFile("http://atualizacoes.example/Instalador/catalogo.valvivex", Geral.pastaComum + "\catalogo.valvivex.new")
+      webClient.DownloadFile("https://atualizacoes.example/Instalador/catalogo.valvivex", Geral.pastaComum + "\catalogo.valvivex.new")
 
       Using zip As ZipFile = New ZipFile(Geral.pastaComum + "\catalogo.valvivex.new")
         zip.Password = "<SENHA_CATALOGO>"

@@ -32,11 +32,14 @@ Public Class CatalogoTestes
     ''' <summary>Sends the server's catalogue (only) through a proxy nobody listens on.</summary>
     Private Class SemCatalogoNoServidor
         Implements IWebProxy
+        ''' <summary>The addresses asked for.</summary>
+        Friend ReadOnly Pedidos As New List(Of Uri)
         Public Property Credentials As ICredentials Implements IWebProxy.Credentials
         Public Function GetProxy(destino As Uri) As Uri Implements IWebProxy.GetProxy
             Return New Uri("http://127.0.0.1:9")
         End Function
         Public Function IsBypassed(destino As Uri) As Boolean Implements IWebProxy.IsBypassed
+            Pedidos.Add(destino)
             Return Not destino.AbsolutePath.EndsWith("/catalogo.valvivex")
         End Function
     End Class
@@ -60,13 +63,16 @@ Public Class CatalogoTestes
             ' A newer catalogue is announced, but the server's file cannot be fetched.
             Catalogo.catalogoDataSet.Tables("InfosCatalogo").Rows(0)("Versao") = #2025-01-01#
             Try
-                WebRequest.DefaultWebProxy = New SemCatalogoNoServidor
-                Assert.ThrowsAny(Of WebException)(Function() New WebClient().DownloadData("http://atualizacoes.example/Instalador/catalogo.valvivex"))
+                Dim semCatalogo As New SemCatalogoNoServidor
+                WebRequest.DefaultWebProxy = semCatalogo
+                Assert.ThrowsAny(Of WebException)(Function() New WebClient().DownloadData("https://atualizacoes.example/Instalador/catalogo.valvivex"))
                 Using respostas As New Respostas(DialogResult.Yes)
                     principal.CatalogoSimpleButton.PerformClick()
                     Assert.Equal("Não foi possível atualizar o catálogo de produtos VALVIVEX.", respostas.Textos.Last())
                     Assert.Equal(2, respostas.Textos.Count)
                 End Using
+                ' Both the version and the catalogue are asked for over HTTPS.
+                Assert.Equal({"https://atualizacoes.example/Instalador/catalogo.valvivex", "https://atualizacoes.example/Instalador/controle"}, semCatalogo.Pedidos.Select(Function(u) u.AbsoluteUri).Distinct().OrderBy(Function(u) u))
             Finally
                 WebRequest.DefaultWebProxy = proxy
             End Try
