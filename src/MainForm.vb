@@ -768,6 +768,11 @@ Public Class MainForm
                 End If
 
             Catch
+                ' The previous row's Update, Remove and Modify stay with it.
+                Me.AtualizarProdutoSimpleButton.Enabled = False
+                Me.RemoverProdutoSimpleButton.Tag = Nothing
+                Me.RemoverProdutoSimpleButton.Enabled = False
+                Me.ModificarSimpleButton.Enabled = False
                 ' Docked to fill the group box, the panel covers labels that may still hold the
                 ' previous product's values.
                 Me.InfosNaoEncontradasPanel.Dock = DockStyle.Fill

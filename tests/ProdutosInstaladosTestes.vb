@@ -47,12 +47,17 @@ Public Class ProdutosInstaladosTestes
                 Assert.Equal("MsiExec.exe /X" & ESQUEMAS_0_9_0, principal.RemoverProdutoSimpleButton.Tag)
                 Assert.True(principal.AtualizarProdutoSimpleButton.Enabled)
                 Assert.False(principal.ModificarSimpleButton.Enabled)
+                ' A row with no details keeps no button of the row before it.
+                FocaProdutoInstalado(principal, ESQUEMAS_FORA)
+                Assert.Equal({False, False, Nothing}, {principal.RemoverProdutoSimpleButton.Enabled, principal.AtualizarProdutoSimpleButton.Enabled, principal.RemoverProdutoSimpleButton.Tag})
 
                 FocaProdutoInstalado(principal, MYSQL_8_0_1)
                 Assert.Equal("/opt/mysql", principal.DirInstalacaoLabel.Text)
                 Assert.Equal("02/01/2025", principal.DataInstalacaoLabel.Text)
                 Assert.True(principal.ModificarSimpleButton.Enabled)
                 Assert.False(principal.AtualizarProdutoSimpleButton.Enabled)
+                FocaProdutoInstalado(principal, ESQUEMAS_FORA)
+                Assert.Equal({False, False}, {principal.RemoverProdutoSimpleButton.Enabled, principal.ModificarSimpleButton.Enabled})
             End Using
         End Using
     End Sub
