@@ -454,10 +454,11 @@ Public Class MainForm
         Try
             ' Obtém o DataRow do produto instalado.
             Dim produtoInstaladoDataRow As DataRow = ProdutosInstaladosGridView.GetFocusedDataRow
-            ' Tag holds the UninstallString stored when the row was focused. It is split on spaces
-            ' and only parts 0 and 1 are used. For example, "MsiExec.exe /X{…}" runs MsiExec.exe
-            ' with "/X{…}"; text after a second space is not passed.
-            Dim uninstallString As String() = Me.RemoverProdutoSimpleButton.Tag.ToString.Split(" ")
+            ' Tag holds the UninstallString stored when the row was focused: the program, quoted
+            ' when its path has spaces, then its arguments. For example, "MsiExec.exe /X{…}" runs
+            ' MsiExec.exe with "/X{…}".
+            Dim comando = System.Text.RegularExpressions.Regex.Match(Me.RemoverProdutoSimpleButton.Tag.ToString, "^\s*(?:""([^""]*)""|(\S+))\s*(.*)$")
+            Dim uninstallString As String() = {comando.Groups(1).Value & comando.Groups(2).Value, comando.Groups(3).Value}
 
             ' Rows outside the catalog run the uninstall command directly.
             If Not Geral.valorNulo(produtoInstaladoDataRow.Item("Catalogado"), False) Then

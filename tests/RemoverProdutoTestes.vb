@@ -10,17 +10,17 @@ Public Class RemoverProdutoTestes
     Sub ForaDoCatalogoRodaODesinstaladorERecarregaALista()
         Dim pasta = NovoInicio()
         Dim argumentos = pasta & "argumentos"
-        Dim desinstalador = Script(pasta & "desinstalador", "echo ""$@"" > " & argumentos)
+        Dim desinstalador = Script(pasta & "desinstalador de teste", "echo ""$@"" > " & argumentos)
         Dim codigo = "{3D0C5B7E-5A41-4F0B-9C7A-2E6B1D4F8A91}"
         Using registro As New Registro, principal As New MainForm
             registro.Escreve("SOFTWARE\VALVIVEX\VALVIVEX Avulso T3", "ProductCode", codigo, "Version", "2.1")
-            registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & codigo, "UninstallString", desinstalador & " /x" & codigo & " /quiet")
+            registro.Escreve("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & codigo, "UninstallString", """" & desinstalador & """ /x" & codigo & " /quiet")
             principal.Show()
             Dim linha = FocaProdutoInstalado(principal, codigo)
             Assert.True(principal.RemoverProdutoSimpleButton.Enabled)
             principal.RemoverProdutoSimpleButton.PerformClick()
-            ' Parts 0 and 1 of UninstallString only.
-            Assert.Equal("/x" & codigo, File.ReadAllText(argumentos).Trim())
+            ' The quoted program, with all its arguments.
+            Assert.Equal("/x" & codigo & " /quiet", File.ReadAllText(argumentos).Trim())
             ' The list was built again.
             Assert.Equal(DataRowState.Detached, linha.RowState)
             Assert.NotNull(CType(principal.ProdutosInstaladosGridControl.DataSource, DataTable).Rows.Find(codigo))
