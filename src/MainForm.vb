@@ -340,22 +340,23 @@ Public Class MainForm
                         If Catalogo.catalogoDataSet.Tables(1).Select("UpgradeCode='" + upgradeCode.Replace("'", "''") + "'", "DataHoraPublicacao DESC").FirstOrDefault.Item("ProductCode") <> produtoInstaladoDataRow.Item("ProductCode") Then
                             produtoInstaladoDataRow.Item("Atualizavel") = True
 
-                            Dim graph As Graphics = Graphics.FromImage(image)
-                            Dim img As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
-                            Dim newWidth, newHeight As Integer
-                            ' The feature icon is drawn at half size in the bottom-right corner of
-                            ' the status icon. For a 16x16 icon an 8x8 copy goes at (8, 8).
-                            ' Math.Floor rounds odd sizes down, so 15 gives 7.
-                            newWidth = Convert.ToInt32(Math.Floor(img.Width / 2))
-                            newHeight = Convert.ToInt32(Math.Floor(img.Height / 2))
+                            Using graph As Graphics = Graphics.FromImage(image)
+                                Dim img As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
+                                Dim newWidth, newHeight As Integer
+                                ' The feature icon is drawn at half size in the bottom-right corner of
+                                ' the status icon. For a 16x16 icon an 8x8 copy goes at (8, 8).
+                                ' Math.Floor rounds odd sizes down, so 15 gives 7.
+                                newWidth = Convert.ToInt32(Math.Floor(img.Width / 2))
+                                newHeight = Convert.ToInt32(Math.Floor(img.Height / 2))
 
-                            graph.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
-                            graph.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-                            graph.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-                            graph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-                            graph.CompositingMode = Drawing2D.CompositingMode.SourceOver
+                                graph.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
+                                graph.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                                graph.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
+                                graph.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+                                graph.CompositingMode = Drawing2D.CompositingMode.SourceOver
 
-                            graph.DrawImage(img, image.Width - newWidth, image.Height - newHeight, newWidth, newHeight)
+                                graph.DrawImage(img, image.Width - newWidth, image.Height - newHeight, newWidth, newHeight)
+                            End Using
 
                         End If
 

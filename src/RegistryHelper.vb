@@ -22,39 +22,42 @@ Partial Friend Module Geral
             ' The 64-bit view is opened explicitly, so a 32-bit process still reads the native
             ' installer keys.
             Using registryBaseKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-                Dim subKey As RegistryKey = registryBaseKey.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UpgradeCodes\" + parsedUpgradeCode.ToUpper + "\")
+                Using subKey As RegistryKey = registryBaseKey.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UpgradeCodes\" + parsedUpgradeCode.ToUpper + "\")
 
-                If subKey Is Nothing Then
-                    Return False
-                Else
-                    For Each productCode As String In subKey.GetValueNames
-                        ' Any value name that is not 32 characters throws FormatException and ends
-                        ' the whole lookup.
-                        productCodesInstalados.Add(ConvertFromRegistryFormat(productCode))
-                    Next
-                End If
+                    If subKey Is Nothing Then
+                        Return False
+                    Else
+                        For Each productCode As String In subKey.GetValueNames
+                            ' Any value name that is not 32 characters throws FormatException and ends
+                            ' the whole lookup.
+                            productCodesInstalados.Add(ConvertFromRegistryFormat(productCode))
+                        Next
+                    End If
+                End Using
             End Using
             Return True
         End Function
 
         Public Shared Function GetUpgradeCode(productCode As Guid) As Guid?
             Dim parsedProductCode = ConvertToRegistryFormat(productCode)
-            Dim upgradeCodeKey = Registry.LocalMachine.OpenSubKey(UpgradeCodeRegistryKey)
-            If upgradeCodeKey Is Nothing Then
-                Return Nothing
-            End If
-            For Each subKeyName In upgradeCodeKey.GetSubKeyNames()
-                Dim subKey = upgradeCodeKey.OpenSubKey(subKeyName)
-                If subKey IsNot Nothing Then
-                    ' The match is a case-insensitive substring test, and the first upgrade-code
-                    ' subkey containing the product code wins.
-                    If subKey.GetValueNames().Any(Function(s) s.IndexOf(parsedProductCode, StringComparison.OrdinalIgnoreCase) >= 0) Then
-                        Dim upgradeCode = subKey.Name.Split("\"c).LastOrDefault()
-                        Return ConvertFromRegistryFormat(upgradeCode)
-                    End If
+            Using upgradeCodeKey = Registry.LocalMachine.OpenSubKey(UpgradeCodeRegistryKey)
+                If upgradeCodeKey Is Nothing Then
+                    Return Nothing
                 End If
-            Next
-            Return Nothing
+                For Each subKeyName In upgradeCodeKey.GetSubKeyNames()
+                    Using subKey = upgradeCodeKey.OpenSubKey(subKeyName)
+                        If subKey IsNot Nothing Then
+                            ' The match is a case-insensitive substring test, and the first upgrade-code
+                            ' subkey containing the product code wins.
+                            If subKey.GetValueNames().Any(Function(s) s.IndexOf(parsedProductCode, StringComparison.OrdinalIgnoreCase) >= 0) Then
+                                Dim upgradeCode = subKey.Name.Split("\"c).LastOrDefault()
+                                Return ConvertFromRegistryFormat(upgradeCode)
+                            End If
+                        End If
+                    End Using
+                Next
+                Return Nothing
+            End Using
         End Function
 
         Public Shared Function ConvertToRegistryFormat(productCode As Guid) As String

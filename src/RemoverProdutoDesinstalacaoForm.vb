@@ -59,6 +59,7 @@ Public Class RemoverProdutoDesinstalacaoForm
         Catch ex As Exception
             Me.DialogResult = DialogResult.Abort
         End Try
+        ProcessoDesinstalador.Dispose()
         Me.Close()
     End Sub
 End Class
