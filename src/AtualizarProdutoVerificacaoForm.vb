@@ -137,6 +137,7 @@ Public Class AtualizarProdutoVerificacaoForm
         Catch ex As ObjectDisposedException
         Catch ex As Exception
             MsgBox("Ocorreu um erro inesperado ao tentar finalizar o VALVIVEX Backup." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Critical, "VALVIVEX Instalador")
+            VALVIVEXBackup_ProntoParaVerificaNovamente()
         End Try
     End Sub
     Private Sub NextSimpleButton_Click(sender As Object, e As EventArgs) Handles NextSimpleButton.Click

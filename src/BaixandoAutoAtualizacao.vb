@@ -44,6 +44,9 @@ Public Class BaixandoAutoAtualizacao
             ' Download Cancelled
             InfoLabelControl.Text = "Download cancelado."
             DLSpeedLabelControl.Text = ""
+        ElseIf e.Error IsNot Nothing Then
+            ' Download failed: the caller says the update was not made.
+            Me.Close()
         Else
             ' Download Completed
             InfoLabelControl.Text = "Download concluído. Verificando a integridade..."
@@ -56,6 +59,7 @@ Public Class BaixandoAutoAtualizacao
                 Me.Close()
             Else
                 If MsgBox("A validação de integridade da atualização falhou." & Environment.NewLine & "Deseja tentar novamente?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "VALVIVEX Instalador") = MsgBoxResult.Yes Then
+                    lastBytes = 0
                     WebClient.DownloadFileAsync(New Uri(_URLDownload), _arquivoDestino)
                 Else
                     _baixouComSucesso = False

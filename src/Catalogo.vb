@@ -142,6 +142,8 @@ Module Catalogo
         Try
           If AtualizaCatalogo(False) Then
             CarregaCatalogo()
+          Else
+            Throw New Exception("O catálogo não pôde ser obtido.")
           End If
         Catch ex1 As Exception
           MsgBox("Não foi possível atualizar o catálogo de produtos VALVIVEX." + Environment.NewLine + Environment.NewLine +

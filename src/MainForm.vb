@@ -504,6 +504,7 @@ Public Class MainForm
             CarregaProdutosInstalados()
 
         Catch ex As Exception
+            MsgBox("Não foi possível remover o produto." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Critical, "VALVIVEX Instalador")
         End Try
     End Sub
 

@@ -143,6 +143,7 @@ Public Class RemoverProdutoVerificacaoForm
 
         Catch ex As Exception
             MsgBox("Ocorreu um erro inesperado ao tentar finalizar o VALVIVEX Backup." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Critical, "VALVIVEX Instalador")
+            VALVIVEXBackup_ProntoParaVerificaNovamente()
         End Try
     End Sub
 
