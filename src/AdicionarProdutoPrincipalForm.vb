@@ -77,22 +77,17 @@ Public Class AdicionarProdutoPrincipalForm
                 ' Find searches by primary key, so Tables(0) must be keyed on UpgradeCode.
                 produtoSelecionadoDataRow = Catalogo.catalogoDataSet.Tables(0).Rows.Find(CatalogoProdutosGridView.GetRowCellValue(e.RowHandle, "UpgradeCode"))
                 ' Versions are sorted by publication date, newest first. If a product has none,
-                ' this returns Nothing and the label and button keep their previous state.
+                ' this returns Nothing and the product cannot be installed.
                 versaoSelecionadaDataRow = Catalogo.catalogoDataSet.Tables(1).Select("UpgradeCode='" + produtoSelecionadoDataRow("UpgradeCode").ToString.Replace("'", "''") + "'", "DataHoraPublicacao DESC").FirstOrDefault
 
-                If versaoSelecionadaDataRow IsNot Nothing Then
-                    If Catalogo.versaoInstalavel(versaoSelecionadaDataRow) Then
-                        LabelControl2.Text = "Ao continuar, você irá instalar o <b>" & produtoSelecionadoDataRow("Nome") & "</b> versão <b>" & versaoSelecionadaDataRow("Versao") & "</b>."
-                        LabelControl2.Show()
-                        NextSimpleButton.Enabled = True
-                    Else
-                        LabelControl2.Text = "Não será possível instalar este produto. Contate a administração!"
-                        LabelControl2.Show()
-                        NextSimpleButton.Enabled = False
-                    End If
-
+                If versaoSelecionadaDataRow IsNot Nothing AndAlso Catalogo.versaoInstalavel(versaoSelecionadaDataRow) Then
+                    LabelControl2.Text = "Ao continuar, você irá instalar o <b>" & produtoSelecionadoDataRow("Nome") & "</b> versão <b>" & versaoSelecionadaDataRow("Versao") & "</b>."
+                    LabelControl2.Show()
+                    NextSimpleButton.Enabled = True
                 Else
-                    Exit Sub
+                    LabelControl2.Text = "Não será possível instalar este produto. Contate a administração!"
+                    LabelControl2.Show()
+                    NextSimpleButton.Enabled = False
                 End If
 
             Else

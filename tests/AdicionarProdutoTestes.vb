@@ -99,6 +99,12 @@ Public Class AdicionarProdutoTestes
                 Assert.Equal({False, True, False}, Enumerable.Range(0, 3).Select(Function(h) grade.GetRowCellValue(h, "Selecao").Equals(True)))
                 ClicaCelula(grade, 1, selecao)
                 Assert.False(escolha.NextSimpleButton.Enabled)
+                ' A product with no published version can't be gone on with either.
+                ClicaCelula(grade, 1, selecao)
+                UltimaVersao(Produto("VALVIVEX Esquemas XSD")).Delete()
+                ClicaCelula(grade, 2, selecao)
+                Assert.Equal("Não será possível instalar este produto. Contate a administração!", escolha.LabelControl2.Text)
+                Assert.False(escolha.NextSimpleButton.Enabled)
             End Using
         End Using
     End Sub
