@@ -38,7 +38,7 @@ Public Class AtualizarProdutoSumarioForm
             End If
         End If
 
-        Me.Text = "VALVIVEX Instalador - Atualização do " & nomeProdutoInstalado & " (" & _produtoParaAtualizarDataRow("Versao") & " -> " & _produtoAtualizadoDataRow("Versao") & ")"
+        Me.Text = "VALVIVEX Instalador - Atualização do " & nomeProdutoInstalado & " (" & _produtoParaAtualizarDataRow("Versao") & " -> " & _produtoAtualizadoDataRow?("Versao") & ")"
 
     End Sub
 

@@ -49,6 +49,17 @@ Public Class AtualizarProdutoTestes
             Assert.Equal(DialogResult.OK, Atualiza())
             Assert.NotNull(principal.AtualizarProdutos_AtualizouSucessoForm)
             Assert.Null(principal.AtualizarProdutos_AtualizouFalhaForm)
+
+            ' With no version of the product left in the catalogue, the window loads to its end with
+            ' Continuar disabled.
+            For Each versao In Catalogo.catalogoDataSet.Tables("VersoesProdutos").Select("UpgradeCode='" & RemoverProdutoTestes.UpgradeBackup & "'")
+                versao.Delete()
+            Next
+            Using semVersao As New AtualizarProdutoSumarioForm(linha)
+                semVersao.Show()
+                Assert.Equal("VALVIVEX Instalador - Atualização do VALVIVEX Backup (4.0.130 -> )", semVersao.Text)
+                Assert.False(semVersao.NextSimpleButton.Enabled)
+            End Using
         End Using
     End Sub
 
