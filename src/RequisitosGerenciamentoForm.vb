@@ -115,6 +115,7 @@ Public Class RequisitosGerenciamentoForm
         For Each requisitoListadoDataRow As DataRow In listaRequisitosDataTable.Rows
             Dim productCodeInstaladoList As List(Of Guid) = New List(Of Guid)
             If RegistryHelper.UpgradeCodeInstalado(Guid.Parse(requisitoListadoDataRow("UpgradeCodeRequisito").ToString), productCodeInstaladoList) Then
+                Dim quantidadeFaltandoAntes As Integer = quantidadeFaltando
                 'Iterando o registro WIN32 à procura da mesma versão do programa citado na lista instalada
                 For Each productCodeInstalado As Guid In productCodeInstaladoList
                     'Se encontrou a mesma versão, atualiza a imagem, demarca como instalador e adiciona que a versão já está intalada
@@ -128,11 +129,14 @@ Public Class RequisitosGerenciamentoForm
                         AlterarRegistro(requisitoListadoDataRow, "ImagemStatus", imagemInstalado)
                         AlterarRegistro(requisitoListadoDataRow, "VersaoInstalada", requisitoListadoDataRow("Versao").ToString)
                         AlterarRegistro(requisitoListadoDataRow, "StatusAcoes", 1)
+                        ' The differing codes counted before this one are not missing after all.
+                        quantidadeFaltando = quantidadeFaltandoAntes
                         Exit For
                     Else
                         ' Each installed code that differs is counted once, but only when
                         ' ForcaVersao is set, so an older version of a non-forced requisite does
-                        ' not block Continuar. The count is only ever compared against zero.
+                        ' not block Continuar. A later match takes the count back. The count is
+                        ' only ever compared against zero.
                         If CBool(requisitoListadoDataRow("ForcaVersao")) Then quantidadeFaltando += 1
                         'Se não encontrou e a mesma versão está intalada, busca a mesma imagem,
                         'ao qual, no canto inferior direito, tem uma estrela branca em um cículo laranja

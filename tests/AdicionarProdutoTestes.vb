@@ -126,6 +126,12 @@ Public Class AdicionarProdutoTestes
                     Assert.Equal(Not forcada, requisitos.NextSimpleButton.Enabled)
                 End Using
             Next
+            ' The required version installed too, listed after the other one: nothing is missing.
+            registro.Produto(Requisito, RequisitoProduto, "DisplayVersion", "2.0.0")
+            Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, exemplo, UltimaVersao(exemplo))
+                requisitos.Show()
+                Esperar(Function() requisitos.NextSimpleButton.Enabled, 10)
+            End Using
             ' A product without requisites goes straight on to finding its installer.
             Dim backup = Produto("VALVIVEX Backup")
             Using requisitos As New RequisitosGerenciamentoForm(RequisitosGerenciamentoForm.TipoInstalacao.Instalacao, backup, UltimaVersao(backup))
