@@ -11,7 +11,7 @@ Public Class AdicionarProdutoMySQLForm
     Private Sub MySQLInstallerSimpleButton_Click(sender As Object, e As EventArgs) Handles MySQLInstallerSimpleButton.Click
 
         ' This stops a second run from starting; the button is enabled again only when the
-        ' installer is not found.
+        ' installer is not found or cannot be started.
         MySQLInstallerSimpleButton.Enabled = False
 
         ' The trailing backslash is needed because file names are appended directly.
@@ -40,9 +40,17 @@ Public Class AdicionarProdutoMySQLForm
 
             MySQLInstallerSimpleButton.Text = "MySQL Installer em execução"
 
-            Dim mysqlInstaller As Process = Process.Start(pasta & "MySQLInstaller.exe", "Community")
-            ' The form closes only after the installer exits.
-            mysqlInstaller.WaitForExit()
+            Try
+                Dim mysqlInstaller As Process = Process.Start(pasta & "MySQLInstaller.exe", "Community")
+                ' The form closes only after the installer exits.
+                mysqlInstaller.WaitForExit()
+                mysqlInstaller.Dispose()
+            Catch ex As Exception
+                MsgBox("Não foi possível iniciar o MySQL Installer." & vbNewLine & ex.Message, MsgBoxStyle.Exclamation, "VALVIVEX Instalador")
+                MySQLInstallerSimpleButton.Text = "Iniciar MySQL Installer"
+                MySQLInstallerSimpleButton.Enabled = True
+                Exit Sub
+            End Try
 
             Me.Close()
 

@@ -39,6 +39,15 @@ Public Class AdicionarMySQLTestes
                 ' False it does not map the form's backslash path. Only MySQL Installer's run is seen.
                 Assert.Equal({"installer Community"}, File.ReadAllLines(chamadas))
                 Assert.Equal(DialogResult.Cancel, requisitos.DialogResult)
+                ' A MySQL Installer that can't be started is reported, and the button is given back.
+                File.Delete(pastaMySQL & "MySQLInstaller.exe")
+                File.WriteAllText(pastaMySQL & "MySQLInstaller.exe", "")
+                Using respostas As New Respostas, mysql As New AdicionarProdutoMySQLForm
+                    mysql.Show()
+                    mysql.MySQLInstallerSimpleButton.PerformClick()
+                    Assert.StartsWith("Não foi possível iniciar o MySQL Installer.", respostas.Textos.Single())
+                    Assert.True(mysql.MySQLInstallerSimpleButton.Enabled)
+                End Using
             Finally
                 If existia Then
                     File.Delete(pastaMySQL & "MySQLInstallerConsole.exe")
