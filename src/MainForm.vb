@@ -329,7 +329,7 @@ Public Class MainForm
 
                         ' Catalogued versions get the apply icon. Catalogado also decides which
                         ' path the Remove button takes.
-                        Dim image As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png")
+                        Dim image As Image = New Bitmap(DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png"))
                         produtoInstaladoDataRow.Item("Catalogado") = True
 
                         ' The newest catalog version is the first row for this UpgradeCode when

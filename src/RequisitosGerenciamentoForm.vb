@@ -119,7 +119,7 @@ Public Class RequisitosGerenciamentoForm
                 'Iterando o registro WIN32 à procura da mesma versão do programa citado na lista instalada
                 For Each productCodeInstalado As Guid In productCodeInstaladoList
                     'Se encontrou a mesma versão, atualiza a imagem, demarca como instalador e adiciona que a versão já está intalada
-                    Dim imagemInstalado As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png")
+                    Dim imagemInstalado As Image = New Bitmap(DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png"))
                     ' Guid.ToString gives lowercase digits without braces, so the installed code
                     ' is wrapped in braces and uppercased to match how ProductCodeRequisito is
                     ' compared here.
@@ -140,21 +140,22 @@ Public Class RequisitosGerenciamentoForm
                         If CBool(requisitoListadoDataRow("ForcaVersao")) Then quantidadeFaltando += 1
                         'Se não encontrou e a mesma versão está intalada, busca a mesma imagem,
                         'ao qual, no canto inferior direito, tem uma estrela branca em um cículo laranja
-                        Dim G As Graphics = Graphics.FromImage(imagemInstalado)
-                        Dim imagemEstrela As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
+                        Using G As Graphics = Graphics.FromImage(imagemInstalado)
+                            Dim imagemEstrela As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
 
-                        ' Half the star's size, rounded down. For a 16x16 star and icon, it is
-                        ' drawn 8x8 at (8, 8), covering the bottom-right quarter of the icon.
-                        Dim comprimentroEstrelaMetade As Integer = System.Convert.ToInt32(Math.Floor(imagemEstrela.Width / 2))
-                        Dim alturaEstrelaMetade As Integer = System.Convert.ToInt32(Math.Floor(imagemEstrela.Height / 2))
+                            ' Half the star's size, rounded down. For a 16x16 star and icon, it is
+                            ' drawn 8x8 at (8, 8), covering the bottom-right quarter of the icon.
+                            Dim comprimentroEstrelaMetade As Integer = System.Convert.ToInt32(Math.Floor(imagemEstrela.Width / 2))
+                            Dim alturaEstrelaMetade As Integer = System.Convert.ToInt32(Math.Floor(imagemEstrela.Height / 2))
 
-                        G.CompositingQuality = CompositingQuality.HighQuality
-                        G.InterpolationMode = InterpolationMode.HighQualityBicubic
-                        G.PixelOffsetMode = PixelOffsetMode.HighQuality
-                        G.SmoothingMode = SmoothingMode.AntiAlias
-                        G.CompositingMode = CompositingMode.SourceOver
+                            G.CompositingQuality = CompositingQuality.HighQuality
+                            G.InterpolationMode = InterpolationMode.HighQualityBicubic
+                            G.PixelOffsetMode = PixelOffsetMode.HighQuality
+                            G.SmoothingMode = SmoothingMode.AntiAlias
+                            G.CompositingMode = CompositingMode.SourceOver
 
-                        G.DrawImage(imagemEstrela, imagemInstalado.Width - comprimentroEstrelaMetade, imagemInstalado.Height - alturaEstrelaMetade, comprimentroEstrelaMetade, alturaEstrelaMetade)
+                            G.DrawImage(imagemEstrela, imagemInstalado.Width - comprimentroEstrelaMetade, imagemInstalado.Height - alturaEstrelaMetade, comprimentroEstrelaMetade, alturaEstrelaMetade)
+                        End Using
 
                         AlterarRegistro(requisitoListadoDataRow, "ImagemStatus", imagemInstalado)
 

@@ -189,7 +189,7 @@ Public Class RequisitosGerenciamentoMySQLForm
 
                 AlterarRegistro(requisitoDataRow, "VersaoInstalada", versao)
 
-                Dim image2 As Image = ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png")
+                Dim image2 As Image = New Bitmap(ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png"))
 
                 ' Exact string comparison, so "8.0.1" and "8.0.01" count as different versions.
                 If Geral.valorNulo(requisitoDataRow("Versao"), "") = versao Then
@@ -199,20 +199,21 @@ Public Class RequisitosGerenciamentoMySQLForm
                 Else
                     ' Overlays the feature icon on the bottom-right quarter. For 16x16 icons,
                     ' centerX = centerY = 8, so an 8x8 copy is drawn at (8, 8).
-                    Dim gD As Graphics = Graphics.FromImage(image2)
+                    Using gD As Graphics = Graphics.FromImage(image2)
 
-                    Dim bm2 As Image = ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
+                        Dim bm2 As Image = ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
 
-                    Dim centerX As Integer = Math.Floor(bm2.Width / 2)
-                    Dim centerY As Integer = Math.Floor(bm2.Height / 2)
+                        Dim centerX As Integer = Math.Floor(bm2.Width / 2)
+                        Dim centerY As Integer = Math.Floor(bm2.Height / 2)
 
-                    gD.CompositingQuality = CompositingQuality.HighQuality
-                    gD.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-                    gD.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
-                    gD.SmoothingMode = SmoothingMode.AntiAlias
-                    gD.CompositingMode = Drawing2D.CompositingMode.SourceOver
+                        gD.CompositingQuality = CompositingQuality.HighQuality
+                        gD.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                        gD.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
+                        gD.SmoothingMode = SmoothingMode.AntiAlias
+                        gD.CompositingMode = Drawing2D.CompositingMode.SourceOver
 
-                    gD.DrawImage(bm2, image2.Width - centerX, image2.Height - centerY, centerX, centerY)
+                        gD.DrawImage(bm2, image2.Width - centerX, image2.Height - centerY, centerX, centerY)
+                    End Using
 
                     AlterarRegistro(requisitoDataRow, "ImagemStatus", image2)
                     AlterarRegistro(requisitoDataRow, "StatusAcoes", 3)
