@@ -150,6 +150,9 @@ Public Class AdicionarProdutoEncontrarInstaladorForm
                     DownloadPanelControl.Show()
 
 
+                    ' A retry would otherwise add the handlers a second time.
+                    RemoveHandler Downloader.DownloadProgressChanged, AddressOf ProgressoDownload
+                    RemoveHandler Downloader.DownloadFileCompleted, AddressOf ConcluidoDownload
                     AddHandler Downloader.DownloadProgressChanged, AddressOf ProgressoDownload
                     AddHandler Downloader.DownloadFileCompleted, AddressOf ConcluidoDownload
 
@@ -406,7 +409,9 @@ Public Class AdicionarProdutoEncontrarInstaladorForm
 
                             End If
 
-                        Catch
+                        Catch ex As Exception
+
+                            MsgBoxUIThread("Não foi possível verificar o instalador selecionado." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Exclamation, "VALVIVEX Instalador")
 
                         Finally
 

@@ -160,6 +160,7 @@ Public Class AdicionarProdutoInstalacaoForm
             MainForm.AdicionarProdutos_InstalouFalhaForm = New AdicionarProdutoPosInstalacaoFalhaForm(produtoSelecionadoDataRow, versaoSelecionadaDataRow) With {.Location = Me.Location}
             DialogResult = DialogResult.Abort
         End Try
+        ProcessoInstalador.Dispose()
 
         Complete = True
         Me.Close()

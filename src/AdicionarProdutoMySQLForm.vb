@@ -33,6 +33,7 @@ Public Class AdicionarProdutoMySQLForm
                 mysqlInstallerConsole.WaitForExit()
             Catch ex As Exception
             End Try
+            mysqlInstallerConsole.Dispose()
 
         End If
 

@@ -38,9 +38,10 @@ Public Class AdicionarProdutoPosInstalacaoFalhaForm
     Private Sub SimpleButton1_Click(sender As Object, e As EventArgs) Handles SimpleButton1.Click
 
         Try
-            ' Opens the log with its associated program; errors are ignored.
+            ' Opens the log with its associated program; an error is shown.
             Process.Start(_logFile)
         Catch ex As Exception
+            MsgBox("Não foi possível abrir o log da instalação." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Exclamation, "VALVIVEX Instalador")
         End Try
 
     End Sub

@@ -127,6 +127,7 @@ Public Class AdicionarProdutoPrincipalForm
             reqMySQLForm.Location = Me.Location
 
             reqMySQLForm.ShowDialog(Me)
+            reqMySQLForm.Dispose()
 
         ElseIf nomeProduto.StartsWith("VALVIVEX Esquemas XSD") Then
             'Caso o produto selecionado seja o VALVIVEX Esquemas XSD, instalar automaticamente
@@ -136,6 +137,7 @@ Public Class AdicionarProdutoPrincipalForm
             acoesGerenciamento.Location = Me.Location
 
             acoesGerenciamento.ShowDialog(Me)
+            acoesGerenciamento.Dispose()
 
 
         Else

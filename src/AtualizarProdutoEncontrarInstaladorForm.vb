@@ -114,6 +114,9 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
                 DadosDownloadLabelControl.Text = ""
                 DownloadPanelControl.Show()
 
+                ' A retry would otherwise add the handlers a second time.
+                RemoveHandler Downloader.DownloadProgressChanged, AddressOf ProgressoDownload
+                RemoveHandler Downloader.DownloadFileCompleted, AddressOf ConcluidoDownload
                 AddHandler Downloader.DownloadProgressChanged, AddressOf ProgressoDownload
                 AddHandler Downloader.DownloadFileCompleted, AddressOf ConcluidoDownload
 
@@ -317,7 +320,8 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
                                                                                   Else
                                                                                       MsgBoxUIThread("O instalador selecionado não é do produto " & _produtoParaAtualizarDataRow("Nome") & " " & _produtoAtualizadoDataRow("Versao") & ".", MsgBoxStyle.Exclamation, "VALVIVEX Instalador")
                                                                                   End If
-                                                                              Catch
+                                                                              Catch ex As Exception
+                                                                                  MsgBoxUIThread("Não foi possível verificar o instalador selecionado." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Exclamation, "VALVIVEX Instalador")
                                                                               Finally
                                                                                   ResetaBotaoEncontrarInstalador()
                                                                               End Try

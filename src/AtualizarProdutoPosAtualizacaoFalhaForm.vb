@@ -37,7 +37,7 @@ Public Class AtualizarProdutoPosAtualizacaoFalhaForm
         Try
             Process.Start(_logFile)
         Catch ex As Exception
-
+            MsgBox("Não foi possível abrir o log da instalação." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Exclamation, "VALVIVEX Instalador")
         End Try
     End Sub
 

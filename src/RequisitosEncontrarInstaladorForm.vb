@@ -115,6 +115,9 @@ Public Class RequisitosEncontrarInstaladorForm
                 DadosDownloadLabelControl.Text = ""
                 DownloadPanelControl.Show()
 
+                ' A retry would otherwise add the handlers a second time.
+                RemoveHandler Downloader.DownloadProgressChanged, AddressOf ProgressoDownload
+                RemoveHandler Downloader.DownloadFileCompleted, AddressOf ConcluidoDownload
                 AddHandler Downloader.DownloadProgressChanged, AddressOf ProgressoDownload
                 AddHandler Downloader.DownloadFileCompleted, AddressOf ConcluidoDownload
                 FazerDownloadRadioButton.Tag = "DOWNLOADING"
@@ -129,6 +132,7 @@ Public Class RequisitosEncontrarInstaladorForm
             If InvokeRequired Then
                 Dim d As New ConcluidoDownloadDelegate(AddressOf ConcluidoDownload)
                 Invoke(d, New Object() {sender, e})
+                Return
             Else
 
 

@@ -163,12 +163,14 @@ Public Class RequisitosGerenciamentoForm
                             ' The 32-bit registry view is read. On 64-bit Windows an entry outside
                             ' that view is not found there.
                             Using localMachineRegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
-                                Dim uninstallRegistryKey As RegistryKey = localMachineRegistryKey.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall")
-                                ' OpenSubKey returns Nothing for a missing key, so the GetValue
-                                ' below throws and the catch shows "?" instead.
-                                Dim productCodeRegistryKey As RegistryKey = uninstallRegistryKey.OpenSubKey("{" & productCodeInstalado.ToString.ToUpper & "}")
+                                Using uninstallRegistryKey As RegistryKey = localMachineRegistryKey.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall")
+                                    ' OpenSubKey returns Nothing for a missing key, so the GetValue
+                                    ' below throws and the catch shows "?" instead.
+                                    Using productCodeRegistryKey As RegistryKey = uninstallRegistryKey.OpenSubKey("{" & productCodeInstalado.ToString.ToUpper & "}")
 
-                                AlterarRegistro(requisitoListadoDataRow, "VersaoInstalada", productCodeRegistryKey.GetValue("DisplayVersion"))
+                                        AlterarRegistro(requisitoListadoDataRow, "VersaoInstalada", productCodeRegistryKey.GetValue("DisplayVersion"))
+                                    End Using
+                                End Using
                             End Using
                         Catch ex As Exception
                             AlterarRegistro(requisitoListadoDataRow, "VersaoInstalada", "?")

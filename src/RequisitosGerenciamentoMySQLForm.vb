@@ -91,8 +91,9 @@ Public Class RequisitosGerenciamentoMySQLForm
                 Directory.CreateDirectory(Geral.pastaComum & "Downloads")
             End If
 
-            Dim client As New WebClient()
-            client.DownloadFile("https://cdn.mysql.com/windows/installer/manifest.zip", Geral.pastaComum & "Downloads\MySQLmanifest.zip")
+            Using client As New WebClient()
+                client.DownloadFile("https://cdn.mysql.com/windows/installer/manifest.zip", Geral.pastaComum & "Downloads\MySQLmanifest.zip")
+            End Using
 
             Using zip1 As ZipFile = New ZipFile(Geral.pastaComum & "Downloads\MySQLmanifest.zip")
                 ' If the entry is missing, FirstOrDefault returns Nothing and Extract throws. The
@@ -120,7 +121,7 @@ Public Class RequisitosGerenciamentoMySQLForm
             End Using
 
         Catch ex As Exception
-
+            MsgBox("Não foi possível obter a versão atual do MySQL Installer." & Environment.NewLine & Environment.NewLine & "Mensagem de erro:" & Environment.NewLine & ex.Message, MsgBoxStyle.Exclamation, "VALVIVEX Instalador")
         Finally
             ' Runs even after a failed download, so a stale manifest is never read on the next
             ' load. Each delete has its own Try so one failure does not skip the other.
@@ -319,8 +320,9 @@ Public Class RequisitosGerenciamentoMySQLForm
                             Dim manifestPath As String = pasta & "NewManifest.zip"
 
                             If Not File.Exists(manifestPath) Then
-                                Dim client As New WebClient()
-                                client.DownloadFile("https://cdn.mysql.com/windows/installer/manifest.zip", manifestPath)
+                                Using client As New WebClient()
+                                    client.DownloadFile("https://cdn.mysql.com/windows/installer/manifest.zip", manifestPath)
+                                End Using
                             End If
 
                             Using zip1 As ZipFile = New ZipFile(manifestPath)

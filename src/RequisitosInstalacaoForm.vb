@@ -159,6 +159,7 @@ Public Class RequisitosInstalacaoForm
         Catch ex As Exception
             Me.DialogResult = DialogResult.Abort
         End Try
+        ProcessoInstalador.Dispose()
 
         Complete = True
         Me.Close()
