@@ -17,7 +17,7 @@ Public Class AdicionarProdutoPrincipalForm
         AddHandler CatalogoProdutosGridView.CustomDrawCell, AddressOf CatalogoProdutosGridView_CustomDrawCell
     End Sub
 
-    Private Sub AdicionarProdutoForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub AdicionarProdutoPrincipalForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Works on a copy so the added Selecao, JaInstalado and Mostra columns never reach the
         ' shared catalogue table. The chosen rows are looked up again in the original table.

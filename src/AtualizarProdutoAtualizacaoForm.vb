@@ -17,7 +17,7 @@ Public Class AtualizarProdutoAtualizacaoForm
         _arquivoInstalacao = arquivoInstalacao
     End Sub
 
-    Private Sub AdicionarProdutoInstalacaoForm_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub AtualizarProdutoAtualizacaoForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim produto As String = _produtoParaAtualizarDataRow("Nome")
 
         ' Drops a trailing " 4.0" (4 characters) from the name, so "Name 4.0" becomes "Name".
@@ -45,7 +45,7 @@ Public Class AtualizarProdutoAtualizacaoForm
     ''' Closing is refused until Complete is set. This stops the user closing the window while an
     ''' installer is still running.
     ''' </summary>
-    Private Sub AdicionarProdutoInstalacaoForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub AtualizarProdutoAtualizacaoForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If Not Complete Then
             If session IsNot Nothing Then
                 e.Cancel = True
@@ -60,7 +60,7 @@ Public Class AtualizarProdutoAtualizacaoForm
         End If
     End Sub
 
-    Private Sub AdicionarProdutoInstalacaoForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub AtualizarProdutoAtualizacaoForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         If Path.GetExtension(_arquivoInstalacao).ToUpper() = ".MSI" Then
             LabelControl2.Text = "Iniciando a atualização..."
             ' The determinate bar takes the marquee's place, since only MSI packages report

@@ -194,7 +194,7 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
         End Try
     End Sub
 
-    Private Sub AdicionarProdutoEncontrarInstaladorForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub AtualizarProdutoEncontrarInstaladorForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim nome As String = _produtoParaAtualizarDataRow("Nome")
 
         If nome.EndsWith(" 4.0") Then
@@ -207,7 +207,7 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
         EncontrarInstaladorLocalBackgroundWorker.RunWorkerAsync()
     End Sub
 
-    Private Sub AdicionarProdutoEncontrarInstaladorForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub AtualizarProdutoEncontrarInstaladorForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         'Cancela o download no modo assíncrono
         If FazerDownloadRadioButton.Tag = "DOWNLOADING" Then
             Downloader.CancelDownloadAsync()

@@ -21,7 +21,7 @@ Public Class AtualizarProdutoVerificacaoForm
 
     End Sub
 
-    Private Sub RemoverProdutoVerificacaoForm_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub AtualizarProdutoVerificacaoForm_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         Dim nome As String = _produtoParaAtualizarDataRow("Nome")
         ' Drops a trailing " 4.0" (4 characters) from the title name, e.g. "VALVIVEX Backup 4.0"
@@ -147,7 +147,7 @@ Public Class AtualizarProdutoVerificacaoForm
         ExecutaVerificacao()
     End Sub
 
-    Private Sub RemoverProdutoVerificacaoForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub AtualizarProdutoVerificacaoForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ExecutaVerificacao()
     End Sub
 

@@ -190,7 +190,7 @@ Public Class RequisitosEncontrarInstaladorForm
         End Try
 
     End Sub
-    Private Sub AdicionarProdutoEncontrarInstaladorForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub RequisitosEncontrarInstaladorForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = "VALVIVEX Instalador - Instalação do " & requisitoSelecionadoDataRow("Nome") & " " & requisitoSelecionadoDataRow("Versao")
 
         EncontrarInstaladorLocalBackgroundWorker.RunWorkerAsync()
@@ -200,7 +200,7 @@ Public Class RequisitosEncontrarInstaladorForm
     Private Delegate Sub UpdateDelegate()
     Private Delegate Sub Update2Delegate(ByVal Arquivo As String)
 
-    Private Sub AdicionarProdutoEncontrarInstaladorForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub RequisitosEncontrarInstaladorForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         If FazerDownloadRadioButton.Tag = "DOWNLOADING" Then Downloader.CancelDownloadAsync()
     End Sub
 

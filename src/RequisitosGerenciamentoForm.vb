@@ -22,7 +22,7 @@ Public Class RequisitosGerenciamentoForm
         Me._tipoInstalacao = tipoInstalacao
     End Sub
 
-    Private Sub AdicionarProdutoRequisitosForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub RequisitosGerenciamentoForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Me.Refresh()
 
         ' These are the requisites of the selected product and version pair. With none, the form
@@ -246,7 +246,7 @@ Public Class RequisitosGerenciamentoForm
     ''' <summary>
     ''' Only the Instalar button raises this. Atualizar runs the same flow in its own handler.
     ''' </summary>
-    Private Sub AcoesRepositoryItemButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles AcoesInstalarRepositoryItemButtonEdit.ButtonClick
+    Private Sub AcoesInstalarRepositoryItemButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles AcoesInstalarRepositoryItemButtonEdit.ButtonClick
         Dim requisitoListadoDataRow As DataRow = Me.RequisitosGridView.GetFocusedDataRow
 
         Dim requisitosEncontrarInstaladorForm As New RequisitosEncontrarInstaladorForm(requisitoListadoDataRow)

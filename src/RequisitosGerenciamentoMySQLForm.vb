@@ -38,7 +38,7 @@ Public Class RequisitosGerenciamentoMySQLForm
     ''' <summary>
     ''' Loading starts on Shown so the form is already visible while the manifest downloads.
     ''' </summary>
-    Private Sub AdicionarProdutoRequisitosForm_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+    Private Sub RequisitosGerenciamentoMySQLForm_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         CarregamentoBackgroundWorker.RunWorkerAsync()
     End Sub
 
@@ -301,7 +301,7 @@ Public Class RequisitosGerenciamentoMySQLForm
     ''' After an install, the manifest is placed in the MySQL Installer data folder if absent and
     ''' extracted there. Failures are ignored, and the whole list is then reloaded.
     ''' </summary>
-    Private Sub AcoesRepositoryItemButtonEdit_ButtonClick(sender As Object, e As ButtonPressedEventArgs) Handles AcoesInstalarRepositoryItemButtonEdit.ButtonClick
+    Private Sub AcoesInstalarRepositoryItemButtonEdit_ButtonClick(sender As Object, e As ButtonPressedEventArgs) Handles AcoesInstalarRepositoryItemButtonEdit.ButtonClick
         Dim focusedDataRow As DataRow = RequisitosGridView.GetFocusedDataRow
 
         Using instaladorForm As New RequisitosEncontrarInstaladorForm(focusedDataRow)
@@ -359,7 +359,7 @@ Public Class RequisitosGerenciamentoMySQLForm
 
     End Sub
 
-    Private Sub RequisitosGerenciamentoForm_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub RequisitosGerenciamentoMySQLForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Text = "VALVIVEX Instalador - Requisitos do MySQL Server"
     End Sub
 

@@ -29,7 +29,7 @@ Public Class RequisitosInstalacaoForm
 
     End Sub
 
-    Private Sub AdicionarProdutoInstalacaoForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub RequisitosInstalacaoForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Text = "VALVIVEX Instalador - Instalação do " & requisitoSelecionadoDataRow("Nome") & " " & requisitoSelecionadoDataRow("Versao")
 
@@ -52,7 +52,7 @@ Public Class RequisitosInstalacaoForm
 
     End Sub
 
-    Private Sub AdicionarProdutoInstalacaoForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub RequisitosInstalacaoForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         If Not Complete Then
 
@@ -75,7 +75,7 @@ Public Class RequisitosInstalacaoForm
 
     End Sub
 
-    Private Sub AdicionarProdutoInstalacaoForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub RequisitosInstalacaoForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
         ' The comparison is made in upper case, so both .msi and .MSI take this branch.
         If Path.GetExtension(_arquivoInstalacao).ToUpper = ".MSI" Then
