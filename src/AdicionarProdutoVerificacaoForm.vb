@@ -10,7 +10,7 @@ Public Class AdicionarProdutoVerificacaoForm
     Private versaoSelecionadaDataRow As DataRow
     Private _arquivoInstalacao As String
 
-    Private Delegate Sub UpdateDeletage()
+    Private Delegate Sub UpdateDelegate()
 
     Public Sub New(produtoSelecionado As DataRow, versaoSelecionada As DataRow, arquivoInstalacao As String)
         InitializeComponent()
@@ -73,7 +73,7 @@ Public Class AdicionarProdutoVerificacaoForm
     ''' </summary>
     Private Sub VALVIVEXBackup_ProntoParaVerificaNovamente()
         If Me.InvokeRequired Then
-            Dim del As New UpdateDeletage(AddressOf VALVIVEXBackup_ProntoParaVerificaNovamente)
+            Dim del As New UpdateDelegate(AddressOf VALVIVEXBackup_ProntoParaVerificaNovamente)
             Me.Invoke(del)
         Else
             InfoLabelControl.Text = "Clique em Continuar para realizar a verificação pré-instalação novamente."
@@ -86,7 +86,7 @@ Public Class AdicionarProdutoVerificacaoForm
 
     Private Sub VALVIVEXBackup_BotaoFinalizando()
         If Me.InvokeRequired Then
-            Dim del As New UpdateDeletage(AddressOf VALVIVEXBackup_BotaoFinalizando)
+            Dim del As New UpdateDelegate(AddressOf VALVIVEXBackup_BotaoFinalizando)
             Me.Invoke(del)
         Else
             VALVIVEXBackup_FinalizarSimpleButton.Enabled = False
@@ -96,7 +96,7 @@ Public Class AdicionarProdutoVerificacaoForm
 
     Private Sub VALVIVEXBackup_FalhouFinalizacao()
         If Me.InvokeRequired Then
-            Dim del As New UpdateDeletage(AddressOf VALVIVEXBackup_FalhouFinalizacao)
+            Dim del As New UpdateDelegate(AddressOf VALVIVEXBackup_FalhouFinalizacao)
             Me.Invoke(del)
         Else
             MsgBox("Não foi possível finalizar o VALVIVEX Backup. Verifique se não há nenhuma tarefa em andamento.", MsgBoxStyle.Exclamation, "VALVIVEX Instalador")

@@ -312,7 +312,7 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
         Using ofd As New OpenFileDialog With {.Filter = "Arquivos de instalação|*.exe;*.msi"}
             If ofd.ShowDialog = DialogResult.OK Then
                 'Calculando o MD5 de um arquivo de tamanho muito grande pode travar o form. Então, é rodado em uma thread separada.
-                Dim function_fazerverificacopmd5 As New Threading.Thread(Sub()
+                Dim verificaMD5Thread As New Threading.Thread(Sub()
                                                                               Try
                                                                                   BotaoVerificandoMD5Instalador()
                                                                                   If Geral.retornaMD5Arquivo(ofd.FileName) = _produtoAtualizadoDataRow.Item("MD5") Then
@@ -326,7 +326,7 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
                                                                                   ResetaBotaoEncontrarInstalador()
                                                                               End Try
                                                                           End Sub) With {.IsBackground = True}
-                function_fazerverificacopmd5.Start()
+                verificaMD5Thread.Start()
             Else
                 EncontrarInstaladorSimpleButton.Enabled = True
             End If

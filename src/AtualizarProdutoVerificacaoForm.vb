@@ -3,7 +3,7 @@ Imports XDMessaging
 
 Public Class AtualizarProdutoVerificacaoForm
 
-    Private Delegate Sub UpdateDeletage()
+    Private Delegate Sub UpdateDelegate()
 
     Private _produtoParaAtualizarDataRow As DataRow
     Private _produtoAtualizadoDataRow As DataRow
@@ -72,7 +72,7 @@ Public Class AtualizarProdutoVerificacaoForm
         ' Called from the BackgroundWorker thread, so UI changes are marshalled to the form's
         ' thread.
         If Me.InvokeRequired Then
-            Dim d As New UpdateDeletage(AddressOf VALVIVEXBackup_ProntoParaVerificaNovamente)
+            Dim d As New UpdateDelegate(AddressOf VALVIVEXBackup_ProntoParaVerificaNovamente)
             Me.Invoke(d)
         Else
             ' After the backup closes, the check is not rerun automatically; Continuar is
@@ -87,7 +87,7 @@ Public Class AtualizarProdutoVerificacaoForm
 
     Private Sub VALVIVEXBackup_BotaoFinalizando()
         If Me.InvokeRequired Then
-            Dim d As New UpdateDeletage(AddressOf VALVIVEXBackup_BotaoFinalizando)
+            Dim d As New UpdateDelegate(AddressOf VALVIVEXBackup_BotaoFinalizando)
             Me.Invoke(d)
         Else
             VALVIVEXBackup_FinalizarSimpleButton.Enabled = False
@@ -98,7 +98,7 @@ Public Class AtualizarProdutoVerificacaoForm
 
     Private Sub VALVIVEXBackup_FalhouFinalizacao()
         If Me.InvokeRequired Then
-            Dim d As New UpdateDeletage(AddressOf VALVIVEXBackup_FalhouFinalizacao)
+            Dim d As New UpdateDelegate(AddressOf VALVIVEXBackup_FalhouFinalizacao)
             Me.Invoke(d)
         Else
             MsgBox("Não foi possível finalizar o VALVIVEX Backup. Verifique se não há nenhuma tarefa em andamento.", MsgBoxStyle.Exclamation, "VALVIVEX Instalador")

@@ -9,7 +9,7 @@ Module Catalogo
   Private Function RetornaEstruturaProdutosVALVIVEXDataSet() As DataSet
     Dim catalogoDataSet As New DataSet("ProdutosVALVIVEX")
 
-    catalogoDataSet.Tables.Add(RetornaEstruturaCatalagoProdutos())
+    catalogoDataSet.Tables.Add(RetornaEstruturaCatalogoProdutos())
     catalogoDataSet.Tables.Add(RetornaEstruturaVersoesProdutos())
     catalogoDataSet.Tables.Add(RetornaEstruturaInfosCatalogo())
 
@@ -75,7 +75,7 @@ Module Catalogo
     Return RequisitosProdutosDataTable
   End Function
 
-  Private Function RetornaEstruturaCatalagoProdutos() As DataTable
+  Private Function RetornaEstruturaCatalogoProdutos() As DataTable
     Dim CatalogoDataTable As New DataTable("CatalogoProdutos")
 
     CatalogoDataTable.Columns.Add("UpgradeCode", Type.GetType("System.String"))

@@ -4,7 +4,7 @@ Imports System.ComponentModel
 
 Public Class RemoverProdutoVerificacaoForm
 
-    Private Delegate Sub UpdateDeletage()
+    Private Delegate Sub UpdateDelegate()
 
     Private produtoSelecionadoDataRow As DataRow
     Private _uninstallString As String()
@@ -66,7 +66,7 @@ Public Class RemoverProdutoVerificacaoForm
         ' Called from the BackgroundWorker thread, so the call is re-run on the UI thread through
         ' Invoke.
         If InvokeRequired Then
-            Dim method As New UpdateDeletage(AddressOf VALVIVEXBackup_ProntoParaVerificaNovamente)
+            Dim method As New UpdateDelegate(AddressOf VALVIVEXBackup_ProntoParaVerificaNovamente)
             Invoke(method)
             Exit Sub
         End If
@@ -81,7 +81,7 @@ Public Class RemoverProdutoVerificacaoForm
     Private Sub VALVIVEXBackup_BotaoFinalizando()
 
         If InvokeRequired Then
-            Dim method As New UpdateDeletage(AddressOf VALVIVEXBackup_BotaoFinalizando)
+            Dim method As New UpdateDelegate(AddressOf VALVIVEXBackup_BotaoFinalizando)
             Invoke(method)
             Exit Sub
         End If
@@ -93,7 +93,7 @@ Public Class RemoverProdutoVerificacaoForm
     Private Sub VALVIVEXBackup_FalhouFinalizacao()
 
         If InvokeRequired Then
-            Dim method As New UpdateDeletage(AddressOf VALVIVEXBackup_FalhouFinalizacao)
+            Dim method As New UpdateDelegate(AddressOf VALVIVEXBackup_FalhouFinalizacao)
             Invoke(method)
             Exit Sub
         End If

@@ -145,7 +145,7 @@ Public Class RequisitosGerenciamentoForm
 
                             ' Half the star's size, rounded down. For a 16x16 star and icon, it is
                             ' drawn 8x8 at (8, 8), covering the bottom-right quarter of the icon.
-                            Dim comprimentroEstrelaMetade As Integer = System.Convert.ToInt32(Math.Floor(imagemEstrela.Width / 2))
+                            Dim comprimentoEstrelaMetade As Integer = System.Convert.ToInt32(Math.Floor(imagemEstrela.Width / 2))
                             Dim alturaEstrelaMetade As Integer = System.Convert.ToInt32(Math.Floor(imagemEstrela.Height / 2))
 
                             G.CompositingQuality = CompositingQuality.HighQuality
@@ -154,7 +154,7 @@ Public Class RequisitosGerenciamentoForm
                             G.SmoothingMode = SmoothingMode.AntiAlias
                             G.CompositingMode = CompositingMode.SourceOver
 
-                            G.DrawImage(imagemEstrela, imagemInstalado.Width - comprimentroEstrelaMetade, imagemInstalado.Height - alturaEstrelaMetade, comprimentroEstrelaMetade, alturaEstrelaMetade)
+                            G.DrawImage(imagemEstrela, imagemInstalado.Width - comprimentoEstrelaMetade, imagemInstalado.Height - alturaEstrelaMetade, comprimentoEstrelaMetade, alturaEstrelaMetade)
                         End Using
 
                         AlterarRegistro(requisitoListadoDataRow, "ImagemStatus", imagemInstalado)
