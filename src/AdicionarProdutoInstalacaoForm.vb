@@ -26,11 +26,11 @@ Public Class AdicionarProdutoInstalacaoForm
 
     Private Sub AdicionarProdutoInstalacaoForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        Dim nome1 As String = produtoSelecionadoDataRow("Nome")
+        Dim nomeProduto As String = produtoSelecionadoDataRow("Nome")
         ' Drops a trailing " 4.0" or " 5.7" (four characters) from the product name, so "X 5.7"
         ' becomes "X" before the version is added to the title.
-        If nome1.EndsWith(" 4.0") OrElse nome1.EndsWith(" 5.7") Then nome1 = nome1.Substring(0, nome1.Length - 4)
-        Me.Text = "VALVIVEX Instalador - Instalação do " & nome1 & " " & versaoSelecionadaDataRow("Versao")
+        If nomeProduto.EndsWith(" 4.0") OrElse nomeProduto.EndsWith(" 5.7") Then nomeProduto = nomeProduto.Substring(0, nomeProduto.Length - 4)
+        Me.Text = "VALVIVEX Instalador - Instalação do " & nomeProduto & " " & versaoSelecionadaDataRow("Versao")
 
     End Sub
 

@@ -22,10 +22,10 @@ Public Class AdicionarProdutoPosInstalacaoFalhaForm
 
     Private Sub AdicionarProdutoPosInstalacaoFalhaForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        Dim nome1 As String = produtoSelecionadoDataRow("Nome")
+        Dim nomeProduto As String = produtoSelecionadoDataRow("Nome")
         ' Only the " 4.0" suffix is removed here.
-        If nome1.EndsWith(" 4.0") Then nome1 = nome1.Substring(0, nome1.Length - 4)
-        Me.Text = "VALVIVEX Instalador - Instalação do " & nome1 & " " & versaoSelecionadaDataRow("Versao")
+        If nomeProduto.EndsWith(" 4.0") Then nomeProduto = nomeProduto.Substring(0, nomeProduto.Length - 4)
+        Me.Text = "VALVIVEX Instalador - Instalação do " & nomeProduto & " " & versaoSelecionadaDataRow("Versao")
 
     End Sub
 

@@ -21,13 +21,13 @@ Public Class AdicionarProdutoPrincipalForm
 
         ' Works on a copy so the added Selecao, JaInstalado and Mostra columns never reach the
         ' shared catalogue table. The chosen rows are looked up again in the original table.
-        Dim catalogoDataSet As DataTable = Catalogo.catalogoDataSet.Tables(0).Copy
+        Dim catalogoDataTable As DataTable = Catalogo.catalogoDataSet.Tables(0).Copy
 
-        catalogoDataSet.Columns.Add("Selecao", System.Type.GetType("System.Boolean"))
-        catalogoDataSet.Columns.Add("JaInstalado", System.Type.GetType("System.Boolean"))
-        catalogoDataSet.Columns.Add("Mostra", System.Type.GetType("System.Boolean"))
+        catalogoDataTable.Columns.Add("Selecao", System.Type.GetType("System.Boolean"))
+        catalogoDataTable.Columns.Add("JaInstalado", System.Type.GetType("System.Boolean"))
+        catalogoDataTable.Columns.Add("Mostra", System.Type.GetType("System.Boolean"))
 
-        For Each row As DataRow In catalogoDataSet.Rows
+        For Each row As DataRow In catalogoDataTable.Rows
 
             ' Quotes are doubled so an UpgradeCode containing an apostrophe cannot break the
             ' Select filter expression.
@@ -51,7 +51,7 @@ Public Class AdicionarProdutoPrincipalForm
         ' therefore have a NaoAdicionavel column.
         CatalogoProdutosGridView.ActiveFilterString = "Mostra=TRUE AND NaoAdicionavel<>TRUE"
 
-        CatalogoProdutosGridControl.DataSource = catalogoDataSet
+        CatalogoProdutosGridControl.DataSource = catalogoDataTable
 
     End Sub
 

@@ -52,25 +52,25 @@ Partial Friend Module Geral
     ''' B".
     ''' </summary>
     Function PegaBytesLegivel(i As Long) As String
-        Dim posicao_absoluta As Long = If(i < 0, -i, i)
+        Dim valorAbsoluto As Long = If(i < 0, -i, i)
         Dim sufixo As String
         Dim leitura As Double
-        If posicao_absoluta >= &H1000000000000000L Then
+        If valorAbsoluto >= &H1000000000000000L Then
             sufixo = "EB"
             leitura = (i >> 50)
-        ElseIf posicao_absoluta >= &H4000000000000L Then
+        ElseIf valorAbsoluto >= &H4000000000000L Then
             sufixo = "PB"
             leitura = (i >> 40)
-        ElseIf posicao_absoluta >= &H10000000000L Then
+        ElseIf valorAbsoluto >= &H10000000000L Then
             sufixo = "TB"
             leitura = (i >> 30)
-        ElseIf posicao_absoluta >= &H40000000 Then
+        ElseIf valorAbsoluto >= &H40000000 Then
             sufixo = "GB"
             leitura = (i >> 20)
-        ElseIf posicao_absoluta >= &H100000 Then
+        ElseIf valorAbsoluto >= &H100000 Then
             sufixo = "MB"
             leitura = (i >> 10)
-        ElseIf posicao_absoluta >= &H400 Then
+        ElseIf valorAbsoluto >= &H400 Then
             sufixo = "KB"
             leitura = i
         Else

@@ -93,12 +93,12 @@ Public Class MainForm
     ''' the current handler by itself. Returns False when no update took place.
     ''' </summary>
     Public Function VerificaAtualizaVelriVan() As Boolean
-        Dim retorno As Boolean
-        Dim versaoExigeAtualizacao As Boolean
+        Dim falhaConexao As Boolean
+        Dim jaAtualizado As Boolean
 
         Try
-            If Not AutoAtualizacao.AtualizaVelriVan(retorno, versaoExigeAtualizacao, True) Then
-                If Not versaoExigeAtualizacao Then
+            If Not AutoAtualizacao.AtualizaVelriVan(falhaConexao, jaAtualizado, True) Then
+                If Not jaAtualizado Then
                     ' The label image doubles as the flag that lets
                     ' VersaoSoftwareLabelControl_Click try the update again. The hand cursor marks
                     ' the label as clickable.
@@ -116,9 +116,9 @@ Public Class MainForm
 
         Catch ex As Exception
 
-            ' When retorno was already set before the exception, the error is dropped and False is
-            ' returned without a message.
-            If retorno Then
+            ' A failed connection (falhaConexao) drops the error and returns False without a
+            ' message.
+            If falhaConexao Then
                 Return False
             End If
 
@@ -633,8 +633,7 @@ Public Class MainForm
 #End Region
 
     Private Sub VersaoSoftwareLabelControl_Click(sender As Object, e As EventArgs) Handles VersaoSoftwareLabelControl.Click
-        ' UseImage is set only when the last update check returned False with
-        ' versaoExigeAtualizacao False.
+        ' UseImage is set only when the last update check returned False with jaAtualizado False.
         If VersaoSoftwareLabelControl.Appearance.Options.UseImage Then
             If Not VerificaAtualizaVelriVan() Then
                 MsgBox("Não foi possível atualizar o VALVIVEX Instalador." & Environment.NewLine & "Tente novamente mais tarde.", MsgBoxStyle.Exclamation, "VALVIVEX Instalador")

@@ -60,15 +60,15 @@ Partial Friend Module Geral
             End Using
         End Function
 
-        Public Shared Function ConvertToRegistryFormat(productCode As Guid) As String
-            Return Reverse(productCode, GuidRegistryFormatPattern)
+        Public Shared Function ConvertToRegistryFormat(code As Guid) As String
+            Return Reverse(code, GuidRegistryFormatPattern)
         End Function
-        Public Shared Function ConvertFromRegistryFormat(upgradeCode As String) As Guid
-            If upgradeCode Is Nothing OrElse upgradeCode.Length <> 32 Then
+        Public Shared Function ConvertFromRegistryFormat(registryCode As String) As Guid
+            If registryCode Is Nothing OrElse registryCode.Length <> 32 Then
                 Throw New FormatException("ProductCode inválido.")
             End If
-            upgradeCode = Reverse(upgradeCode, GuidRegistryFormatPattern)
-            Return Guid.Parse(upgradeCode)
+            registryCode = Reverse(registryCode, GuidRegistryFormatPattern)
+            Return Guid.Parse(registryCode)
         End Function
         ''' <summary>
         ''' Dashes are stripped first so a Guid's text gives 32 hex digits. Reversing the same

@@ -95,10 +95,10 @@ Public Class RequisitosGerenciamentoMySQLForm
                 client.DownloadFile("https://cdn.mysql.com/windows/installer/manifest.zip", Geral.pastaComum & "Downloads\MySQLmanifest.zip")
             End Using
 
-            Using zip1 As ZipFile = New ZipFile(Geral.pastaComum & "Downloads\MySQLmanifest.zip")
+            Using zip As ZipFile = New ZipFile(Geral.pastaComum & "Downloads\MySQLmanifest.zip")
                 ' If the entry is missing, FirstOrDefault returns Nothing and Extract throws. The
                 ' catch below then leaves Versao empty.
-                zip1.Entries.FirstOrDefault(Function(x) x.FileName = "UpdateInformation.xml").Extract(Geral.pastaComum & "Downloads", ExtractExistingFileAction.OverwriteSilently)
+                zip.Entries.FirstOrDefault(Function(x) x.FileName = "UpdateInformation.xml").Extract(Geral.pastaComum & "Downloads", ExtractExistingFileAction.OverwriteSilently)
 
                 Dim arquivoXML As XmlDocument = New XmlDocument()
                 ' With no resolver, the manifest cannot pull in external entities or DTDs.
@@ -106,13 +106,13 @@ Public Class RequisitosGerenciamentoMySQLForm
                 arquivoXML.Load(Geral.pastaComum & "Downloads\UpdateInformation.xml")
 
                 Dim versao As String = arquivoXML.DocumentElement.SelectSingleNode("Version").InnerText
-                Dim link__1 As String = arquivoXML.DocumentElement.SelectSingleNode("CommunityURL").InnerText
+                Dim link As String = arquivoXML.DocumentElement.SelectSingleNode("CommunityURL").InnerText
                 Dim hash As String = arquivoXML.DocumentElement.SelectSingleNode("CommunityHash").InnerText
 
-                Dim nomeArquivo As String = Path.GetFileName(link__1)
+                Dim nomeArquivo As String = Path.GetFileName(link)
 
                 AlterarRegistro(requisitoMySQLInstaller, "Versao", versao)
-                AlterarRegistro(requisitoMySQLInstaller, "LinkFTP", link__1)
+                AlterarRegistro(requisitoMySQLInstaller, "LinkFTP", link)
                 ' Only CommunityHash is taken from the manifest, and it is stored in the SHA1
                 ' column.
                 AlterarRegistro(requisitoMySQLInstaller, "MD5", DBNull.Value)
@@ -154,11 +154,11 @@ Public Class RequisitosGerenciamentoMySQLForm
         Dim contagemVerificacao As Integer = 0
 
         For Each requisitoDataRow As DataRow In listaRequisitosDataTable.Rows
-            Dim listaUpgradeCode As List(Of Guid) = New List(Of Guid)
+            Dim productCodesInstalados As List(Of Guid) = New List(Of Guid)
 
             ' A False result and an empty product code list are both treated as not installed.
-            If Geral.RegistryHelper.UpgradeCodeInstalado(Guid.Parse(requisitoDataRow("UpgradeCodeRequisito").ToString), listaUpgradeCode) Then
-                If listaUpgradeCode.Count = 0 Then 'Requisito não instalado
+            If Geral.RegistryHelper.UpgradeCodeInstalado(Guid.Parse(requisitoDataRow("UpgradeCodeRequisito").ToString), productCodesInstalados) Then
+                If productCodesInstalados.Count = 0 Then 'Requisito não instalado
                     Dim imageCancelado As Image = ImageResourceCache.Default.GetImage("images/actions/cancel_16x16.png")
 
                     AlterarRegistro(requisitoDataRow, "ImagemStatus", imageCancelado)
@@ -171,7 +171,7 @@ Public Class RequisitosGerenciamentoMySQLForm
                 End If
 
                 ' Only the first product code found is used to read the installed version.
-                Dim ProductCodeRequisito As Guid = listaUpgradeCode.First
+                Dim ProductCodeRequisito As Guid = productCodesInstalados.First
 
                 Dim versao As String = "?"
 
@@ -190,22 +190,22 @@ Public Class RequisitosGerenciamentoMySQLForm
 
                 AlterarRegistro(requisitoDataRow, "VersaoInstalada", versao)
 
-                Dim image2 As Image = New Bitmap(ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png"))
+                Dim imagemInstalado As Image = New Bitmap(ImageResourceCache.Default.GetImage("images/actions/apply_16x16.png"))
 
                 ' Exact string comparison, so "8.0.1" and "8.0.01" count as different versions.
                 If Geral.valorNulo(requisitoDataRow("Versao"), "") = versao Then
-                    AlterarRegistro(requisitoDataRow, "ImagemStatus", image2)
+                    AlterarRegistro(requisitoDataRow, "ImagemStatus", imagemInstalado)
                     AlterarRegistro(requisitoDataRow, "StatusAcoes", 1)
                     Exit For
                 Else
                     ' Overlays the feature icon on the bottom-right quarter. For 16x16 icons,
-                    ' centerX = centerY = 8, so an 8x8 copy is drawn at (8, 8).
-                    Using gD As Graphics = Graphics.FromImage(image2)
+                    ' both halves are 8, so an 8x8 copy is drawn at (8, 8).
+                    Using gD As Graphics = Graphics.FromImage(imagemInstalado)
 
-                        Dim bm2 As Image = ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
+                        Dim imagemEstrela As Image = ImageResourceCache.Default.GetImage("images/support/feature_16x16.png")
 
-                        Dim centerX As Integer = Math.Floor(bm2.Width / 2)
-                        Dim centerY As Integer = Math.Floor(bm2.Height / 2)
+                        Dim comprimentoEstrelaMetade As Integer = Math.Floor(imagemEstrela.Width / 2)
+                        Dim alturaEstrelaMetade As Integer = Math.Floor(imagemEstrela.Height / 2)
 
                         gD.CompositingQuality = CompositingQuality.HighQuality
                         gD.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
@@ -213,10 +213,10 @@ Public Class RequisitosGerenciamentoMySQLForm
                         gD.SmoothingMode = SmoothingMode.AntiAlias
                         gD.CompositingMode = Drawing2D.CompositingMode.SourceOver
 
-                        gD.DrawImage(bm2, image2.Width - centerX, image2.Height - centerY, centerX, centerY)
+                        gD.DrawImage(imagemEstrela, imagemInstalado.Width - comprimentoEstrelaMetade, imagemInstalado.Height - alturaEstrelaMetade, comprimentoEstrelaMetade, alturaEstrelaMetade)
                     End Using
 
-                    AlterarRegistro(requisitoDataRow, "ImagemStatus", image2)
+                    AlterarRegistro(requisitoDataRow, "ImagemStatus", imagemInstalado)
                     AlterarRegistro(requisitoDataRow, "StatusAcoes", 3)
 
                 End If
@@ -325,8 +325,8 @@ Public Class RequisitosGerenciamentoMySQLForm
                                 End Using
                             End If
 
-                            Using zip1 As ZipFile = New ZipFile(manifestPath)
-                                zip1.ExtractAll(pasta & "Manifest")
+                            Using zip As ZipFile = New ZipFile(manifestPath)
+                                zip.ExtractAll(pasta & "Manifest")
                             End Using
 
                         Catch
