@@ -24,7 +24,7 @@ Public Class AdicionarProdutoPosInstalacaoSucessoForm
             nomeProduto = nomeProduto.Substring(0, nomeProduto.Length - 4)
         End If
 
-        Me.Text = CStr("VALVIVEX Instalador - Instalação do " & nomeProduto & " " & versaoSelecionadaDataRow("Versao"))
+        Me.Text = "VALVIVEX Instalador - Instalação do " & nomeProduto & " " & versaoSelecionadaDataRow("Versao")
     End Sub
 
 

@@ -167,7 +167,7 @@ Public Class AtualizarProdutoEncontrarInstaladorForm
     Private Sub ProgressoDownload(ByVal sender As Object, ByVal e As FileDownloader.DownloadFileProgressChangedArgs)
         Try
             DadosDownloadLabelControl.Text = PegaBytesLegivel(e.BytesReceived) & " de " & PegaBytesLegivel(e.TotalBytesToReceive) & " recebido(s)."
-            DownloadProgressBarControl.EditValue = CType(e, System.ComponentModel.ProgressChangedEventArgs).ProgressPercentage
+            DownloadProgressBarControl.EditValue = e.ProgressPercentage
 
             'Stackoverflow: http://stackoverflow.com/questions/12487996/how-to-add-counter-for-download-of-contents-download-rate-speed-and-size
 

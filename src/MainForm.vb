@@ -267,7 +267,7 @@ Public Class MainForm
             ' row, so one UpgradeCode can give several rows.
             Dim produtosInstaladosCatalogo As New List(Of Guid)
             Dim upgradeCode As String = catalogoProdutoDataRow.Item("UpgradeCode")
-            If Geral.RegistryHelper.UpgradeCodeInstalado(Guid.Parse(catalogoProdutoDataRow.Item("UpgradeCode").ToString()), produtosInstaladosCatalogo) Then
+            If Geral.RegistryHelper.UpgradeCodeInstalado(Guid.Parse(upgradeCode), produtosInstaladosCatalogo) Then
 
                 For Each ProductCode As Guid In produtosInstaladosCatalogo
 
@@ -364,8 +364,7 @@ Public Class MainForm
                     Else
                         ' Products outside the catalog get the warning icon and stay
                         ' non-updatable, except for the case below.
-                        Dim image As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/status/warning_16x16.png")
-                        produtoInstaladoDataRow.Item("ImagemStatus") = image
+                        produtoInstaladoDataRow.Item("ImagemStatus") = DevExpress.Images.ImageResourceCache.Default.GetImage("images/status/warning_16x16.png")
                         ' MySQL Server permite atualização manual mesmo fora do catálogo.
                         If produtoInstaladoDataRow.Item("Nome") = "MySQL Server 5.7" Then
                             produtoInstaladoDataRow.Item("Atualizavel") = True
@@ -428,8 +427,7 @@ Public Class MainForm
                             ' shown as X86.
                             produtoInstaladoDataRow.Item("Arquitetura") = "X86"
 
-                            Dim img As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/status/warning_16x16.png")
-                            produtoInstaladoDataRow.Item("ImagemStatus") = img
+                            produtoInstaladoDataRow.Item("ImagemStatus") = DevExpress.Images.ImageResourceCache.Default.GetImage("images/status/warning_16x16.png")
 
                             ' Adiciona a linha à tabela de produtos instalados.
                             produtosInstaladosDataTable.Rows.Add(produtoInstaladoDataRow)

@@ -22,7 +22,7 @@ Partial Friend Module Geral
             ' The 64-bit view is opened explicitly, so a 32-bit process still reads the native
             ' installer keys.
             Using registryBaseKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-                Using subKey As RegistryKey = registryBaseKey.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UpgradeCodes\" + parsedUpgradeCode.ToUpper + "\")
+                Using subKey As RegistryKey = registryBaseKey.OpenSubKey(UpgradeCodeRegistryKey + "\" + parsedUpgradeCode.ToUpper + "\")
 
                     If subKey Is Nothing Then
                         Return False

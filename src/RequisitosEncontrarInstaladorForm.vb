@@ -23,13 +23,11 @@ Public Class RequisitosEncontrarInstaladorForm
     End Sub
 
     Private Function RetornaListaDiretorios() As List(Of String)
-        Dim lista As New List(Of String) From {
+        Return New List(Of String) From {
             pastaComum & "Instaladores\",
             "C:\",
             Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
         }
-
-        Return lista
     End Function
 
     Private Sub InstaladorLocalRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles InstaladorLocalRadioButton.CheckedChanged

@@ -79,10 +79,9 @@ Public Class RequisitosGerenciamentoForm
             ' no version, the result is Nothing and the requisite is left out of the list.
             Dim requisitoVersoesDataRow = catalogoDataSet.Tables("VersoesRequisitos").Select("UpgradeCode='" & requisitoProdutoDataRow("UpgradeCodeRequisito") & "'", "DataHoraPublicacao DESC").FirstOrDefault
 
-            Dim imagem As Image = Nothing
             ' Every listed row shows the refresh icon until the registry check sets its real
             ' status.
-            imagem = DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/refresh_16x16.png")
+            Dim imagem As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/refresh_16x16.png")
 
             If Not requisitoVersoesDataRow Is Nothing Then
                 Dim requisitoListadoDataRow As DataRow = listaRequisitosDataTable.NewRow
@@ -184,8 +183,7 @@ Public Class RequisitosGerenciamentoForm
             Else
                 ' A requisite with nothing installed always counts as missing, whatever
                 ' ForcaVersao says.
-                Dim imagem As Image = Nothing
-                imagem = DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/cancel_16x16.png")
+                Dim imagem As Image = DevExpress.Images.ImageResourceCache.Default.GetImage("images/actions/cancel_16x16.png")
                 AlterarRegistro(requisitoListadoDataRow, "ImagemStatus", imagem)
                 AlterarRegistro(requisitoListadoDataRow, "VersaoInstalada", "Nenhuma")
                 AlterarRegistro(requisitoListadoDataRow, "StatusAcoes", 2)
@@ -249,18 +247,16 @@ Public Class RequisitosGerenciamentoForm
     Private Sub AcoesInstalarRepositoryItemButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles AcoesInstalarRepositoryItemButtonEdit.ButtonClick
         Dim requisitoListadoDataRow As DataRow = Me.RequisitosGridView.GetFocusedDataRow
 
-        Dim requisitosEncontrarInstaladorForm As New RequisitosEncontrarInstaladorForm(requisitoListadoDataRow)
-        requisitosEncontrarInstaladorForm.Location = Me.Location
-        Using instalarNecessarioForm = requisitosEncontrarInstaladorForm
-            If instalarNecessarioForm.ShowDialog(Me) = DialogResult.OK Then
-                Dim requisitosInstalacaoForm As New RequisitosInstalacaoForm(requisitoListadoDataRow, requisitosEncontrarInstaladorForm.ArquivoInstalacao)
-                requisitosInstalacaoForm.Location = Me.Location
-                Using instalacaoNecessariaForm = requisitosInstalacaoForm
+        Using requisitosEncontrarInstaladorForm As New RequisitosEncontrarInstaladorForm(requisitoListadoDataRow)
+            requisitosEncontrarInstaladorForm.Location = Me.Location
+            If requisitosEncontrarInstaladorForm.ShowDialog(Me) = DialogResult.OK Then
+                Using requisitosInstalacaoForm As New RequisitosInstalacaoForm(requisitoListadoDataRow, requisitosEncontrarInstaladorForm.ArquivoInstalacao)
+                    requisitosInstalacaoForm.Location = Me.Location
                     ' The DialogResult is converted to Boolean, so any result other than None
                     ' reruns the check.
-                    If instalacaoNecessariaForm.ShowDialog(Me) Then
+                    If requisitosInstalacaoForm.ShowDialog(Me) Then
                         'Força a atualização da grid e tabela, controlada internamente
-                        Me.RequisitosGridView.FocusedRowHandle = Int32.MinValue
+                        Me.RequisitosGridView.FocusedRowHandle = DevExpress.XtraGrid.GridControl.InvalidRowHandle
                         ' RunWorkerAsync throws if the worker is still busy. The rerun overwrites
                         ' status, icon and installed version for every row.
                         Me.RequisitosBackgroundWorker.RunWorkerAsync()
@@ -280,10 +276,9 @@ Public Class RequisitosGerenciamentoForm
         End If
 
         If nomeProdutoSelecionado = "MySQL Server" Then
-            Dim adicionarProdutoMySQLForm As New AdicionarProdutoMySQLForm
-            adicionarProdutoMySQLForm.Location = Me.Location
-            Using instalacao = adicionarProdutoMySQLForm
-                instalacao.ShowDialog(Me)
+            Using adicionarProdutoMySQLForm As New AdicionarProdutoMySQLForm
+                adicionarProdutoMySQLForm.Location = Me.Location
+                adicionarProdutoMySQLForm.ShowDialog(Me)
                 ' After the MySQL form the result is always Cancel, and the installed products are
                 ' reloaded.
                 Me.DialogResult = DialogResult.Cancel
@@ -336,16 +331,14 @@ Public Class RequisitosGerenciamentoForm
     Private Sub AcoesAtualizarRepositoryItemButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles AcoesAtualizarRepositoryItemButtonEdit.ButtonClick
         Dim requisitoListadoDataRow As DataRow = Me.RequisitosGridView.GetFocusedDataRow
 
-        Dim requisitosEncontrarInstaladorForm As New RequisitosEncontrarInstaladorForm(requisitoListadoDataRow)
-        requisitosEncontrarInstaladorForm.Location = Me.Location
-        Using instalarNecessarioForm = requisitosEncontrarInstaladorForm
-            If instalarNecessarioForm.ShowDialog(Me) = DialogResult.OK Then
-                Dim requisitosInstalacaoForm As New RequisitosInstalacaoForm(requisitoListadoDataRow, requisitosEncontrarInstaladorForm.ArquivoInstalacao)
-                requisitosInstalacaoForm.Location = Me.Location
-                Using instalacaoNecessariaForm = requisitosInstalacaoForm
-                    If instalacaoNecessariaForm.ShowDialog(Me) Then
+        Using requisitosEncontrarInstaladorForm As New RequisitosEncontrarInstaladorForm(requisitoListadoDataRow)
+            requisitosEncontrarInstaladorForm.Location = Me.Location
+            If requisitosEncontrarInstaladorForm.ShowDialog(Me) = DialogResult.OK Then
+                Using requisitosInstalacaoForm As New RequisitosInstalacaoForm(requisitoListadoDataRow, requisitosEncontrarInstaladorForm.ArquivoInstalacao)
+                    requisitosInstalacaoForm.Location = Me.Location
+                    If requisitosInstalacaoForm.ShowDialog(Me) Then
                         'Força a atualização da grid e tabela, controlada internamente
-                        Me.RequisitosGridView.FocusedRowHandle = Int32.MinValue
+                        Me.RequisitosGridView.FocusedRowHandle = DevExpress.XtraGrid.GridControl.InvalidRowHandle
                         Me.RequisitosBackgroundWorker.RunWorkerAsync()
                     End If
                 End Using
