@@ -768,7 +768,7 @@ Public Class MainForm
                 End If
 
             Catch
-                ' The previous row's Update, Remove and Modify stay with it.
+                ' Update, Remove and Modify do not keep the previous row's state.
                 Me.AtualizarProdutoSimpleButton.Enabled = False
                 Me.RemoverProdutoSimpleButton.Tag = Nothing
                 Me.RemoverProdutoSimpleButton.Enabled = False
